@@ -42,9 +42,9 @@ Public Class clsArchiveReader
     End Sub
 
 
-    Default Public ReadOnly Property AttributeName(ByVal iIndex As Integer) As String
+    Default Public ReadOnly Property Item(ByVal iIndex As Integer) As String
         Get
-            AttributeName = AttributeNames(iIndex)
+            Item = AttributeNames(iIndex)
         End Get
     End Property
 

@@ -560,7 +560,7 @@ Public Class frmMain
     End Sub
 
 
-    Private Sub dtpFromDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub dtpFromDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpFromDate.ValueChanged
         Try
             Dim tmpChild As Form
             tmpChild = Me.ActiveMdiChild
@@ -572,7 +572,7 @@ Public Class frmMain
         End Try
     End Sub
 
-    Private Sub dtpToDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub dtpToDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpToDate.ValueChanged
         Try
             Dim tmpChild As Form
             tmpChild = Me.ActiveMdiChild

@@ -1225,7 +1225,7 @@ Public Class frmWinCCAuditChild
 
     End Sub
 
-    Private Sub dg_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub dg_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles dgAllAudits.MouseDown, dgConfiguration.MouseDown, dgRuntime.MouseDown, dgDocumentControl.MouseDown, dgWinCCAudit.MouseDown
 
         Dim myItem As ToolStripMenuItem
         Dim myDataGridView As DataGridView
@@ -1292,7 +1292,7 @@ Public Class frmWinCCAuditChild
 
     End Sub
 
-    Private Sub DataSourceChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub DataSourceChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgAllAudits.DataSourceChanged, dgConfiguration.DataSourceChanged, dgRuntime.DataSourceChanged, dgDocumentControl.DataSourceChanged, dgWinCCAudit.DataSourceChanged
 
         Try
 
@@ -1883,7 +1883,7 @@ Public Class frmWinCCAuditChild
 
     End Sub
 
-    Private Sub ColumnWidthsChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewColumnEventArgs)
+    Private Sub ColumnWidthsChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewColumnEventArgs) Handles dgAllAudits.ColumnWidthChanged, dgConfiguration.ColumnWidthChanged, dgRuntime.ColumnWidthChanged, dgDocumentControl.ColumnWidthChanged, dgWinCCAudit.ColumnWidthChanged
 
         If Not Me.IsFlex Then
 
