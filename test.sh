@@ -7,5 +7,5 @@ make -s -C stubs/TextDriver
 dotnet build -v q -nologo tests/AuditViewer.Tests
 stubs/ExcelInterop/register.sh
 stubs/printer.sh
-xvfb-run -a -s "-screen 0 1280x1024x24" mono tests/AuditViewer.Tests/bin/Debug/xunit.console.exe \
+HOME=$(mktemp -d) xvfb-run -a -s "-screen 0 1280x1024x24" mono tests/AuditViewer.Tests/bin/Debug/xunit.console.exe \
     tests/AuditViewer.Tests/bin/Debug/AuditViewer.Tests.dll -parallel none -noappdomain "$@"

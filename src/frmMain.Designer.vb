@@ -701,7 +701,6 @@ Partial Class frmMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.AutoSize = True
         Me.ClientSize = New System.Drawing.Size(821, 651)
         Me.Controls.Add(Me.pnDataValidityIndicator)
         Me.Controls.Add(Me.pnToolbox)

@@ -723,7 +723,7 @@ Public Class frmWinCCAuditChild
                     ' (header text plus 18) is used for the header row and for every data row.
                     ' Cell text that needs more room is trimmed with an ellipsis by oStringFormat;
                     ' rows never grow.
-                    nHeight = e.Graphics.MeasureString(oColumnDG.HeaderText, oColumnDG.InheritedStyle.Font, nWidth).Height + 18
+                    nHeight = e.Graphics.MeasureString(oColumnDG.HeaderText, oColumnDG.HeaderCell.InheritedStyle.Font, nWidth).Height + 18
 
                     oColumnLefts.Add(nLeftOffset)
                     oColumnWidths.Add(nWidth)
@@ -770,7 +770,7 @@ Public Class frmWinCCAuditChild
 
                             e.Graphics.FillRectangle(New SolidBrush(Drawing.Color.LightGray), New Rectangle(oColumnLefts(i), nTopOffset, oColumnWidths(i), nHeight))
                             e.Graphics.DrawRectangle(Pens.Black, New Rectangle(oColumnLefts(i), nTopOffset, oColumnWidths(i), nHeight))
-                            e.Graphics.DrawString(oColumnDG.HeaderText, oColumnDG.InheritedStyle.Font, New SolidBrush(oColumnDG.InheritedStyle.ForeColor), New RectangleF(oColumnLefts(i), nTopOffset, oColumnWidths(i), nHeight), oStringFormat)
+                            e.Graphics.DrawString(oColumnDG.HeaderText, oColumnDG.HeaderCell.InheritedStyle.Font, New SolidBrush(oColumnDG.HeaderCell.InheritedStyle.ForeColor), New RectangleF(oColumnLefts(i), nTopOffset, oColumnWidths(i), nHeight), oStringFormat)
                             i += 1
 
                         End If
@@ -1895,7 +1895,9 @@ Public Class frmWinCCAuditChild
 
     ''' <summary>
     ''' Stores one "width,visible" string per column, in index order, such as "120,True", and saves
-    ''' the settings at once. Flex windows store nothing.
+    ''' the settings at once. Flex windows store nothing. The former collection is replaced, not
+    ''' cleared: RestoreDataGridViewFormat may still be reading it when a restored width raises
+    ''' ColumnWidthChanged.
     ''' </summary>
     Private Function StoreDataGridViewFormat(ByVal DataGridViewName As String) As Boolean
 
@@ -1910,9 +1912,6 @@ Public Class frmWinCCAuditChild
                 Select Case DataGridViewName
                     Case "dgAllAudits"
                         Dim myWidths As New System.Collections.Specialized.StringCollection()
-                        If My.Settings.AllAuditsColumnFormat IsNot Nothing Then
-                            My.Settings.AllAuditsColumnFormat.Clear()
-                        End If
                         For Each myDGC As DataGridViewColumn In Me.dgAllAudits.Columns
                             myWidths.Add(String.Format("{0},{1}", myDGC.Width, myDGC.Visible))
                         Next
@@ -1920,9 +1919,6 @@ Public Class frmWinCCAuditChild
                         My.Settings.Save()
                     Case "dgConfiguration"
                         Dim myWidths As New System.Collections.Specialized.StringCollection()
-                        If My.Settings.ConfigurationColumnFormat IsNot Nothing Then
-                            My.Settings.ConfigurationColumnFormat.Clear()
-                        End If
                         For Each myDGC As DataGridViewColumn In Me.dgConfiguration.Columns
                             myWidths.Add(String.Format("{0},{1}", myDGC.Width, myDGC.Visible))
                         Next
@@ -1931,9 +1927,6 @@ Public Class frmWinCCAuditChild
 
                     Case "dgRuntime"
                         Dim myWidths As New System.Collections.Specialized.StringCollection()
-                        If My.Settings.RuntimeColumnFormat IsNot Nothing Then
-                            My.Settings.RuntimeColumnFormat.Clear()
-                        End If
                         For Each myDGC As DataGridViewColumn In Me.dgRuntime.Columns
                             myWidths.Add(String.Format("{0},{1}", myDGC.Width, myDGC.Visible))
                         Next
@@ -1942,9 +1935,6 @@ Public Class frmWinCCAuditChild
 
                     Case "dgDocumentControl"
                         Dim myWidths As New System.Collections.Specialized.StringCollection()
-                        If My.Settings.DocumentControlColumnFormat IsNot Nothing Then
-                            My.Settings.DocumentControlColumnFormat.Clear()
-                        End If
                         For Each myDGC As DataGridViewColumn In Me.dgDocumentControl.Columns
                             myWidths.Add(String.Format("{0},{1}", myDGC.Width, myDGC.Visible))
                         Next
@@ -1953,9 +1943,6 @@ Public Class frmWinCCAuditChild
 
                     Case "dgWinCCAudit"
                         Dim myWidths As New System.Collections.Specialized.StringCollection()
-                        If My.Settings.WinCCAuditColumnFormat IsNot Nothing Then
-                            My.Settings.WinCCAuditColumnFormat.Clear()
-                        End If
                         For Each myDGC As DataGridViewColumn In Me.dgWinCCAudit.Columns
                             myWidths.Add(String.Format("{0},{1}", myDGC.Width, myDGC.Visible))
                         Next
@@ -2148,10 +2135,12 @@ Public Class frmWinCCAuditChild
     ''' Uses a new DataView, so the grids' own RowFilters are untouched, and ToTable returns a copy
     ''' holding only the matching rows. Runtime here means OA rows only. The lookup of "results"
     ''' also finds "Results", because DataSet name lookups ignore case when a single table matches.
+    ''' Archive windows keep their rows only in dsAllAudits, so a tab without its own data set
+    ''' filters those.
     ''' </summary>
     Private Function SetDataTableRowFilter(ByRef ds As DataSet) As DataTable
 
-        Dim dv As DataView = New DataView(ds.Tables("results"))
+        Dim dv As DataView = New DataView(If(ds, Me.dsAllAudits).Tables("results"))
 
         Select Case CType(Me.Tabcontrol1.SelectedTab.Name, String)
             Case "dcAllAudits"

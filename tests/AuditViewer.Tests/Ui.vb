@@ -59,6 +59,13 @@ Public Module Ui
     End Sub
 
     ''' <summary>
+    ''' The next font, print or page setup dialog that opens (Mono shows them in a DialogForm).
+    ''' </summary>
+    Public Sub AnswerCommonDialog(ByVal answer As Action(Of Form))
+        Answers.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(CommonDialog).GetNestedType("DialogForm", BindingFlags.NonPublic), answer))
+    End Sub
+
+    ''' <summary>
     ''' The main window as the program makes it: the default instance of frmMain, shown.
     ''' </summary>
     Public Function StartMain() As frmMain
@@ -109,7 +116,9 @@ Public Module Ui
             If text IsNot Nothing Then
                 Answered.Add(f)
                 Messages.Add(CStr(text.GetValue(f)))
-                Console.WriteLine("Message box: " & CStr(text.GetValue(f)))
+                Console.WriteLine("Message box: " & f.Text & ": " & CStr(text.GetValue(f)))
+
+
                 f.Close()
                 Continue For
             End If
@@ -118,7 +127,8 @@ Public Module Ui
                 Answered.Add(f)
                 Dim answer As Action(Of Form) = Answers(i).Value
                 Answers.RemoveAt(i)
-                answer(f)
+                ' Posted, so that the dialogs the answer itself opens are answered too.
+                f.BeginInvoke(answer, f)
             End If
         Next
     End Sub

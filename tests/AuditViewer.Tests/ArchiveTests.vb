@@ -1,0 +1,202 @@
+Imports System.Reflection
+
+''' <summary>
+''' J4 archives, J6 date filter, J9 clear, J10 autosize, J11 column menu, J12 export, J13 print,
+''' J14 font, J17 window layout.
+''' </summary>
+<Collection("UI")>
+Public Class ArchiveTests
+
+    Private Shared Function Child(ByVal main As frmMain) As frmWinCCAuditChild
+        Return CType(main.ActiveMdiChild, frmWinCCAuditChild)
+    End Function
+
+    <Fact>
+    Public Sub SoundArchiveOpensWithGreenLightAndTabsFilterByAuditType()
+        Dim archive As String = TestData.WriteArchive(TestData.AuditRows())
+        Ui.Run(Sub()
+                   Dim main As frmMain = Ui.StartMain()
+                   TestData.OpenArchive(main, archive)
+                   Dim c As frmWinCCAuditChild = Child(main)
+                   Assert.Empty(Ui.Messages)
+                   Assert.Equal(10, c.dgAllAudits.RowCount)
+                   Assert.Equal("10 records", main.ToolStripStatusLabel2.Text)
+                   Assert.True(main.pnDataValidityIndicator.Visible)
+                   Assert.False(main.pnFilterCriteria.Visible)
+                   Assert.Equal(CType(main.ImageList1.Images(0), Drawing.Bitmap).GetPixel(8, 8), CType(main.pboxIntgrityCheck.Image, Drawing.Bitmap).GetPixel(8, 8))
+                   Assert.True(main.mnuFilePrint.Enabled)
+                   Assert.True(main.tbPrintPreview.Enabled)
+                   c.Tabcontrol1.SelectedTab = c.dcConfiguration
+                   Assert.Equal({"CS", "CS", "CS"}, TestData.Cells(c.dgConfiguration, "AuditType"))
+                   c.Tabcontrol1.SelectedTab = c.dcDocumentControl
+                   Assert.Equal({"DC", "DC"}, TestData.Cells(c.dgDocumentControl, "AuditType"))
+                   Assert.Equal("2 records", main.ToolStripStatusLabel2.Text)
+                   c.Tabcontrol1.SelectedTab = c.dcAllAudits
+                   Assert.Equal(10, c.dgAllAudits.RowCount)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TamperedArchiveIsRefusedNamingItsFirstBadRecord()
+        Dim archive As String = TestData.WriteArchive(TestData.AuditRows(), tamperedRecord:=3)
+        Ui.Run(Sub()
+                   Dim main As frmMain = Ui.StartMain()
+                   TestData.OpenArchive(main, archive)
+                   Assert.Empty(main.MdiChildren)
+                   Assert.Single(Ui.Messages)
+                   Assert.Contains("record 3 ", Ui.Messages(0))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DatesPickedAfterSwitchingTheFilterOnLimitTheQuery()
+        Dim archive As String = TestData.WriteArchive(TestData.AuditRows())
+        Ui.Run(Sub()
+                   Dim main As frmMain = Ui.StartMain()
+                   TestData.OpenArchive(main, archive)
+                   main.cboxDateTimeFilter.Checked = True
+                   Assert.True(main.dtpFromDate.Enabled)
+                   Assert.Equal(New Resources.ResourceManager(GetType(frmMain)).GetString("cboxDateTimeFilter_on.Text"), main.cboxDateTimeFilter.Text)
+                   main.dtpFromDate.Value = New DateTime(2026, 12, 3)
+                   main.dtpToDate.Value = New DateTime(2026, 12, 6, 23, 0, 0)
+                   main.mnuToolsQuery.PerformClick()
+                   Assert.Equal({"3", "4", "5", "6"}, TestData.Cells(Child(main).dgAllAudits, "Nr"))
+                   main.cboxDateTimeFilter.Checked = False
+                   main.mnuToolsQuery.PerformClick()
+                   Assert.Equal(10, Child(main).dgAllAudits.RowCount)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ClearEmptiesTheGridsAndAutosizeFitsTheColumns()
+        Dim archive As String = TestData.WriteArchive(TestData.AuditRows())
+        Ui.Run(Sub()
+                   Dim main As frmMain = Ui.StartMain()
+                   TestData.OpenArchive(main, archive)
+                   Dim c As frmWinCCAuditChild = Child(main)
+                   c.dgAllAudits.Columns("UserName").Width = 5
+                   Ui.Click(main.tbColumnAutosize)
+                   Assert.True(c.dgAllAudits.Columns("UserName").Width > 30)
+                   main.mnuToolsClear.PerformClick()
+                   Assert.Equal(0, c.dgAllAudits.RowCount)
+                   Assert.Null(c.dgAllAudits.DataSource)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ColumnMenuHidesAColumnAndTheFormatComesBackWithTheData()
+        Dim archive As String = TestData.WriteArchive(TestData.AuditRows())
+        Try
+            Ui.Run(Sub()
+                       Dim main As frmMain = Ui.StartMain()
+                       TestData.OpenArchive(main, archive)
+                       Dim c As frmWinCCAuditChild = Child(main)
+                       GetType(DataGridView).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c.dgAllAudits, {New MouseEventArgs(MouseButtons.Right, 1, c.dgAllAudits.RowHeadersWidth + 10, c.dgAllAudits.ColumnHeadersHeight \ 2, 0)})
+                       Dim items As List(Of ToolStripMenuItem) = c.ContextMenuColumns.Items.Cast(Of ToolStripMenuItem)().ToList()
+                       Assert.Equal(20, items.Count)
+                       Assert.All(items, Sub(i) Assert.True(i.Checked))
+                       Assert.Same(c.ContextMenuColumns, c.dgAllAudits.ContextMenuStrip)
+                       Ui.Click(items.First(Function(i) i.Text = "PCName"))
+                       Assert.False(c.dgAllAudits.Columns("PCName").Visible)
+                       c.dgAllAudits.Columns("UserName").Width = 77
+                       main.mnuToolsQuery.PerformClick()
+                       Assert.False(c.dgAllAudits.Columns("PCName").Visible)
+                       Assert.Equal(77, c.dgAllAudits.Columns("UserName").Width)
+                       Assert.Empty(Ui.Messages)
+                   End Sub)
+        Finally
+            AuditViewer.My.Settings.AllAuditsColumnFormat = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExportWritesTheCurrentTabsRowsToAWorkbook()
+        Dim archive As String = TestData.WriteArchive(TestData.AuditRows())
+        Dim book As String = Path.Combine(Path.GetTempPath(), "excel-standin", "Book1.csv")
+        File.Delete(book)
+        Ui.Run(Sub()
+                   Dim main As frmMain = Ui.StartMain()
+                   TestData.OpenArchive(main, archive)
+                   Child(main).Tabcontrol1.SelectedTab = Child(main).dcConfiguration
+                   Ui.Click(main.tbExportExcel)
+                   Assert.Empty(Ui.Messages)
+               End Sub)
+        Dim lines As String() = File.ReadAllLines(book)
+        Assert.StartsWith("Nr,DateTime,", lines(0))
+        Assert.Equal({"1", "2", "3"}, lines.Skip(1).Select(Function(l) l.Split(","c)(0)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub PrintAndPreviewPutTheTabOnSeveralPages()
+        Dim archive As String = TestData.WriteArchive(TestData.AuditRows(120))
+        ' cups-pdf writes the job into ~/PDF of the user who printed, named by the job's title.
+        Dim pdfFolder As String = "/root/PDF"
+        Dim started As DateTime = DateTime.Now.AddSeconds(-1)
+        Ui.Run(Sub()
+                   Dim main As frmMain = Ui.StartMain()
+                   TestData.OpenArchive(main, archive)
+                   Dim pages As Integer
+                   AddHandler Child(main).PrintDocument1.PrintPage, Sub(s, e) pages += 1
+                   Ui.AnswerCommonDialog(Sub(d) d.Close())
+                   main.mnuFilePrint.PerformClick()
+                   Assert.True(pages > 1)
+                   pages = 0
+                   Ui.Answer(Of PrintPreviewDialog)(Sub(d)
+                                                        Ui.WaitFor(Function() pages > 1)
+                                                        d.Close()
+                                                    End Sub)
+                   Ui.Click(main.tbPrintPreview)
+                   Assert.True(pages > 1)
+                   Assert.Empty(Ui.Messages)
+               End Sub)
+        Assert.True(Ui.WaitFor(Function() Directory.Exists(pdfFolder) AndAlso Directory.GetFiles(pdfFolder, "*.pdf").Any(Function(f) File.GetLastWriteTime(f) > started)))
+    End Sub
+
+    <Fact>
+    Public Sub ChangeFontAppliesTheChosenFontToTheCurrentGrid()
+        Dim archive As String = TestData.WriteArchive(TestData.AuditRows())
+        Ui.Run(Sub()
+                   Dim main As frmMain = Ui.StartMain()
+                   TestData.OpenArchive(main, archive)
+                   main.FontDialog.Font = New Drawing.Font(Drawing.FontFamily.GenericMonospace, 14)
+                   Ui.AnswerCommonDialog(Sub(d) d.AcceptButton.PerformClick())
+                   main.mnuToolsChangeFont.PerformClick()
+                   Assert.Equal(14, Child(main).dgAllAudits.Font.Size)
+                   Assert.NotEqual(14, Child(main).dgConfiguration.Font.Size)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WindowMenuArrangesTheChildrenAndSidePanelsFollowTheActiveOne()
+        Dim archive As String = TestData.WriteArchive(TestData.AuditRows())
+        Dim flex As String = TestData.WriteFlexFile("Audit.txt", vbTab, Text.Encoding.Unicode, {New DateTime(2026, 12, 1, 9, 0, 0), New DateTime(2026, 12, 2, 14, 5, 9)})
+        Ui.Run(Sub()
+                   Dim main As frmMain = Ui.StartMain()
+                   TestData.OpenArchive(main, archive)
+                   Dim archiveChild As frmWinCCAuditChild = Child(main)
+                   Ui.Answer(Of Explorer1)(Sub(d)
+                                               d.tcSource.SelectedTab = d.tpFlex
+                                               d.txtFlexFile.Text = flex
+                                               d.cboDelimiter.SelectedItem = "Tab"
+                                               d.btnOK.PerformClick()
+                                           End Sub)
+                   main.mnuFileSelectDatabase.PerformClick()
+                   Dim flexChild As frmWinCCAuditChild = Child(main)
+                   Assert.Equal(2, flexChild.dgAllAudits.RowCount)
+                   Assert.False(main.pnDateTimeFilter.Visible)
+                   archiveChild.Activate()
+                   Assert.True(main.pnDateTimeFilter.Visible)
+                   Assert.True(main.pnDataValidityIndicator.Visible)
+                   main.mnuWindowTileVertical.PerformClick()
+                   Assert.Equal(archiveChild.Top, flexChild.Top)
+                   Assert.NotEqual(archiveChild.Left, flexChild.Left)
+                   main.mnuWindowTileHorizontal.PerformClick()
+                   Assert.Equal(archiveChild.Left, flexChild.Left)
+                   Assert.NotEqual(archiveChild.Top, flexChild.Top)
+                   main.mnuWindowCascade.PerformClick()
+                   Assert.NotEqual(archiveChild.Left, flexChild.Left)
+                   Assert.NotEqual(archiveChild.Top, flexChild.Top)
+               End Sub)
+    End Sub
+
+End Class
