@@ -4,6 +4,7 @@ set -euo pipefail
 cd "$(dirname "$0")"
 source ./env.sh
 make -s -C stubs/TextDriver
+dotnet build -v q -nologo stubs/SqlServerStandIn
 dotnet build -v q -nologo tests/AuditViewer.Tests
 stubs/ExcelInterop/register.sh
 stubs/printer.sh
