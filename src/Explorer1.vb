@@ -90,8 +90,10 @@ Public Class Explorer1
             Else
                 connstring = sSource & "User ID=" & txtLogin.Text & ";Password=" & txtPassword.Text & ";"
             End If
-            ' Custom queries run as the read-only login that clsADO.RestoreReadOnlyUser maps.
-            customconnstring = sSource & "User ID=WinCCAuditViewer;Password=;"
+            ' Custom queries run as the read-only login that clsADO.RestoreReadOnlyUser maps. Its
+            ' connections are not pooled: a pool refuses new logins for a while after one failed,
+            ' which would fail the retry that follows RestoreReadOnlyUser.
+            customconnstring = sSource & "User ID=WinCCAuditViewer;Password=;Pooling=False;"
             sDatabaseLocation = cboDatabase.Text
             IntegrityCheckStatus = True
         Else

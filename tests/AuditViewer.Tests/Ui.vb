@@ -66,6 +66,16 @@ Public Module Ui
     End Sub
 
     ''' <summary>
+    ''' The next open or save dialog gets the file name typed and is confirmed.
+    ''' </summary>
+    Public Sub AnswerFileDialog(ByVal dialog As FileDialog, ByVal fileName As String)
+        AnswerCommonDialog(Sub(f)
+                               CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog), ComboBox).Text = fileName
+                               CType(GetType(FileDialog).GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog), Button).PerformClick()
+                           End Sub)
+    End Sub
+
+    ''' <summary>
     ''' The main window as the program makes it: the default instance of frmMain, shown.
     ''' </summary>
     Public Function StartMain() As frmMain

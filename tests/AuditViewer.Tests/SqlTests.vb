@@ -1,0 +1,166 @@
+Imports System.Reflection
+
+''' <summary>
+''' J2 and J3 on a SQL Server audit database, J7 the filter tree, J8 custom queries.
+''' </summary>
+<Collection("UI")>
+Public Class SqlTests
+    Implements IClassFixture(Of SqlServerFixture)
+
+    Private ReadOnly _server As String
+
+    Public Sub New(ByVal fixture As SqlServerFixture)
+        _server = fixture.Server
+    End Sub
+
+    Private Sub OpenDatabase(ByVal main As frmMain, ByVal database As String, Optional ByVal login As String = "sa")
+        Ui.Answer(Of Explorer1)(Sub(d)
+                                    d.cboServer.SelectedItem = _server
+                                    d.cboDatabase.SelectedItem = database
+                                    d.txtLogin.Text = login
+                                    d.txtPassword.Text = "secret"
+                                    d.btnOK.PerformClick()
+                                End Sub)
+        main.mnuFileSelectDatabase.PerformClick()
+    End Sub
+
+    Private Shared Function Child(ByVal main As frmMain) As frmWinCCAuditChild
+        Return CType(main.ActiveMdiChild, frmWinCCAuditChild)
+    End Function
+
+    ''' <summary>
+    ''' A click on the image left of the node's label, where the tree shows its mark.
+    ''' </summary>
+    Private Shared Sub ClickMark(ByVal main As frmMain, ByVal text As String)
+        Dim tree As TreeView = main.FilterCriteriaTreeViewUserControl1.treXml
+        Dim nodes As New List(Of TreeNode)
+        Dim collect As Action(Of TreeNodeCollection) = Sub(c)
+                                                           For Each n As TreeNode In c
+                                                               nodes.Add(n)
+                                                               collect(n.Nodes)
+                                                           Next
+                                                       End Sub
+        collect(tree.Nodes)
+        Dim bounds As Drawing.Rectangle = nodes.First(Function(n) n.Text = text).Bounds
+        GetType(TreeView).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, {New MouseEventArgs(MouseButtons.Left, 1, bounds.X - 9, bounds.Y + bounds.Height \ 2, 0)})
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseChosenInTheDialogOpensAWindowWithEveryTabsRows()
+        Ui.Run(Sub()
+                   Dim main As frmMain = Ui.StartMain()
+                   OpenDatabase(main, "WinCC_Audit_Test")
+                   Dim c As frmWinCCAuditChild = Child(main)
+                   Assert.Empty(Ui.Messages)
+                   Assert.Equal("Audit View " & AuditViewer.ChildNum & " - WinCC_Audit_Test", c.Text)
+                   Assert.True(main.pnFilterCriteria.Visible)
+                   Assert.Equal(10, c.dgAllAudits.RowCount)
+                   Assert.Equal("10 records", main.ToolStripStatusLabel2.Text)
+                   Assert.Equal({"CS", "CS", "CS"}, TestData.Cells(c.dgConfiguration, "AuditType"))
+                   Assert.Equal({"OA", "OA", "RT", "RT"}, TestData.Cells(c.dgRuntime, "AuditType").OrderBy(Function(t) t).ToArray())
+                   Assert.Equal({"DC", "DC"}, TestData.Cells(c.dgDocumentControl, "AuditType"))
+                   Assert.Equal({"AU"}, TestData.Cells(c.dgWinCCAudit, "AuditType"))
+                   c.Tabcontrol1.SelectedTab = c.dcRuntime
+                   Assert.Equal("4 records", main.ToolStripStatusLabel2.Text)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MarksInTheFilterTreeChooseTheCategoriesQueried()
+        Ui.Run(Sub()
+                   Dim main As frmMain = Ui.StartMain()
+                   OpenDatabase(main, "WinCC_Audit_Test")
+                   Dim tree As TreeView = main.FilterCriteriaTreeViewUserControl1.treXml
+                   ClickMark(main, "Configuration")
+                   Dim configuration As TreeNode = tree.Nodes(0).Nodes(0)
+                   Assert.Equal(0, configuration.ImageIndex)
+                   Assert.All(configuration.Nodes.Cast(Of TreeNode)(), Sub(n) Assert.Equal(0, n.ImageIndex))
+                   Assert.Equal(2, tree.Nodes(0).ImageIndex)
+                   ClickMark(main, "Alarm Logging")
+                   Assert.Equal(2, configuration.ImageIndex)
+                   Assert.Equal("True", main.SelectedFilterList("2"))
+                   Assert.Equal("False", main.SelectedFilterList("1"))
+                   main.mnuToolsQuery.PerformClick()
+                   ' One call per marked category, merged in the order of the categories.
+                   Assert.Equal({"10", "2", "4", "5", "6", "7", "8", "9"}, TestData.Cells(Child(main).dgAllAudits, "Nr").OrderBy(Function(n) n).ToArray())
+                   ClickMark(main, "Filter Criteria")
+                   Assert.Equal(1, tree.Nodes(0).ImageIndex)
+                   ClickMark(main, "Filter Criteria")
+                   Assert.False(main.IsFilterSelected)
+                   main.mnuToolsQuery.PerformClick()
+                   Assert.Equal({"Keine Suchkriterien gewählt"}, Ui.Messages)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DateRangeLimitsTheRowsOfTheStoredProcedure()
+        Ui.Run(Sub()
+                   Dim main As frmMain = Ui.StartMain()
+                   OpenDatabase(main, "WinCC_Audit_Test")
+                   main.cboxDateTimeFilter.Checked = True
+                   main.dtpFromDate.Value = New DateTime(2026, 12, 3)
+                   main.dtpToDate.Value = New DateTime(2026, 12, 6, 23, 0, 0)
+                   main.mnuToolsQuery.PerformClick()
+                   Assert.Equal({"6", "5", "4", "3"}, TestData.Cells(Child(main).dgAllAudits, "Nr"))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub QueryBuilderTextRunsAsCustomQueryAndIsSavedAndOpenedAgain()
+        Dim queryFile As String = Path.Combine(TestData.NewFolder(), "cs.vqf")
+        Ui.Run(Sub()
+                   Dim main As frmMain = Ui.StartMain()
+                   OpenDatabase(main, "WinCC_Audit_Test")
+                   Dim c As frmWinCCAuditChild = Child(main)
+                   c.Tabcontrol1.SelectedTab = c.dcCustom
+                   For Each field As String In {"Nr", "UserName"}
+                       c.lvSelectFields.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = field).Checked = True
+                   Next
+                   Dim where As ListViewItem = c.lvWhere.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "AuditType")
+                   where.Checked = True
+                   CType(c.lvWhere.Controls(where.Index).Controls(0), ComboBox).SelectedItem = "="
+                   c.lvWhere.Controls(where.Index + c.lvWhere.Items.Count).Controls(0).Text = "CS"
+                   c.ToolStripButton3.PerformClick()
+                   Assert.Equal("SELECT TOP 1000 Nr,UserName FROM WinCC_Audit_Trails WHERE AuditType = 'CS'", c.txtUserQuery.Text)
+                   c.ToolStripButton4.PerformClick()
+                   Assert.Equal({"1", "2", "3"}, TestData.Cells(c.dgCustom, "Nr"))
+                   Assert.Equal(2, c.dgCustom.ColumnCount)
+                   Ui.AnswerFileDialog(c.dlgSave, queryFile)
+                   c.ToolStripButton2.PerformClick()
+                   c.ToolStripButton5.PerformClick()
+                   Assert.Null(c.dgCustom.DataSource)
+                   c.txtUserQuery.Text = "UPDATE WinCC_Audit_Trails SET UserName = 'x'"
+                   c.ToolStripButton4.PerformClick()
+                   Assert.Equal({"Invalid query"}, Ui.Messages)
+                   Ui.AnswerFileDialog(c.dlgOpen, queryFile)
+                   c.ToolStripButton1.PerformClick()
+                   Assert.Equal("SELECT TOP 1000 Nr,UserName FROM WinCC_Audit_Trails WHERE AuditType = 'CS'", c.txtUserQuery.Text)
+                   Assert.Equal("cs.vqf", c.lblItemOpenedQuery.Text)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MissingReadOnlyUserIsMadeAgainForTheCustomQuery()
+        Ui.Run(Sub()
+                   Dim main As frmMain = Ui.StartMain()
+                   OpenDatabase(main, "WinCC_Audit_NoUser")
+                   Dim c As frmWinCCAuditChild = Child(main)
+                   c.Tabcontrol1.SelectedTab = c.dcCustom
+                   c.txtUserQuery.Text = "SELECT TOP 5 * FROM WinCC_Audit_Trails ORDER BY DateTime DESC"
+                   c.ToolStripButton4.PerformClick()
+                   Assert.Empty(Ui.Messages)
+                   Assert.Equal({"10", "9", "8", "7", "6"}, TestData.Cells(c.dgCustom, "Nr"))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FailedLoginShowsTheServersMessage()
+        Ui.Run(Sub()
+                   Dim main As frmMain = Ui.StartMain()
+                   OpenDatabase(main, "WinCC_Audit_Test", "nobody")
+                   Assert.Contains(Ui.Messages, Function(m) m.Contains("Login failed for user 'nobody'."))
+                   Assert.Equal(0, Child(main).dgAllAudits.RowCount)
+               End Sub)
+    End Sub
+
+End Class
