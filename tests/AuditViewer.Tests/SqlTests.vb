@@ -41,7 +41,9 @@ Public Class SqlTests
                                                            Next
                                                        End Sub
         collect(tree.Nodes)
-        Dim bounds As Drawing.Rectangle = nodes.First(Function(n) n.Text = text).Bounds
+        Dim node As TreeNode = nodes.First(Function(n) n.Text = text)
+        node.EnsureVisible()
+        Dim bounds As Drawing.Rectangle = node.Bounds
         GetType(TreeView).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, {New MouseEventArgs(MouseButtons.Left, 1, bounds.X - 9, bounds.Y + bounds.Height \ 2, 0)})
     End Sub
 
