@@ -357,16 +357,16 @@ Public Class frmWinCCAuditChild
             Dim tmpFileName As String = ""
 
             If Me.bFlexDirtyChars = False Then
-                tmpFileName = Me.ConnectionFileName
+                tmpFileName = Me.ConnectionFilePathName
             Else
-                tmpFileName = "tmpAuditTrail_" & Me.myChildNum & ".csv"
+                tmpFileName = Me.tmpUserFolderName & "\" & "tmpAuditTrail_" & Me.myChildNum & ".csv"
             End If
 
             Try
                 Dim an As IO.StreamReader
                 ' A .csv name is read with the default reader encoding, and anything else as
-                ' UTF-16 (Encoding.Unicode). The name carries no folder, so it resolves against
-                ' the process's current directory. A failure is swallowed.
+                ' UTF-16 (Encoding.Unicode). The header is read from the file the query runs on:
+                ' the file itself or its temp copy. A failure is swallowed.
                 If Microsoft.VisualBasic.Right(tmpFileName, 4) = ".csv" Then
                     an = My.Computer.FileSystem.OpenTextFileReader(tmpFileName)
                 Else
