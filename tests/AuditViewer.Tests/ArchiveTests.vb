@@ -118,6 +118,14 @@ Public Class ArchiveTests
                    Dim main As frmMain = Ui.StartMain()
                    TestData.OpenArchive(main, archive)
                    Child(main).Tabcontrol1.SelectedTab = Child(main).dcConfiguration
+                   Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree("Excel.Application")
+                   Try
+                       Ui.Click(main.tbExportExcel)
+                       Assert.Equal({"Excel NOT Installed"}, Ui.Messages)
+                   Finally
+                       Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("Excel.Application").Close()
+                   End Try
+                   Ui.Messages.Clear()
                    Ui.Click(main.tbExportExcel)
                    Assert.Empty(Ui.Messages)
                End Sub)
