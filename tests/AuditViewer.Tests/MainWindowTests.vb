@@ -27,14 +27,7 @@ Public Class MainWindowTests
                    Assert.Equal(Resource("mnuFile.Text", "en"), main.mnuFile.Text)
                    Assert.Equal(6, main.MenuStrip1.Items.Count)
                    ' The filter tree comes from FilterCriteria.xml with every node marked.
-                   Dim nodes As New List(Of TreeNode)
-                   Dim collect As Action(Of TreeNodeCollection) = Sub(c)
-                                                                      For Each n As TreeNode In c
-                                                                          nodes.Add(n)
-                                                                          collect(n.Nodes)
-                                                                      Next
-                                                                  End Sub
-                   collect(main.FilterCriteriaTreeViewUserControl1.treXml.Nodes)
+                   Dim nodes As List(Of TreeNode) = TestData.Nodes(main.FilterCriteriaTreeViewUserControl1.treXml)
                    Assert.Equal(15, nodes.Count)
                    Assert.All(nodes, Sub(n) Assert.Equal(1, n.ImageIndex))
                    Assert.Equal(10, main.SelectedFilterList.Count)

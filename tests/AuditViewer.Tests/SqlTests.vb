@@ -33,15 +33,7 @@ Public Class SqlTests
     ''' </summary>
     Private Shared Sub ClickMark(ByVal main As frmMain, ByVal text As String)
         Dim tree As TreeView = main.FilterCriteriaTreeViewUserControl1.treXml
-        Dim nodes As New List(Of TreeNode)
-        Dim collect As Action(Of TreeNodeCollection) = Sub(c)
-                                                           For Each n As TreeNode In c
-                                                               nodes.Add(n)
-                                                               collect(n.Nodes)
-                                                           Next
-                                                       End Sub
-        collect(tree.Nodes)
-        Dim node As TreeNode = nodes.First(Function(n) n.Text = text)
+        Dim node As TreeNode = TestData.Nodes(tree).First(Function(n) n.Text = text)
         node.EnsureVisible()
         Dim bounds As Drawing.Rectangle = node.Bounds
         GetType(TreeView).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tree, {New MouseEventArgs(MouseButtons.Left, 1, bounds.X - 9, bounds.Y + bounds.Height \ 2, 0)})

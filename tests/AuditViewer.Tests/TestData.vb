@@ -92,6 +92,21 @@ Public Module TestData
         main.mnuFileSelectDatabase.PerformClick()
     End Sub
 
+    ''' <summary>
+    ''' Every node of the tree, parents before their children.
+    ''' </summary>
+    Public Function Nodes(ByVal tree As TreeView) As List(Of TreeNode)
+        Dim all As New List(Of TreeNode)
+        Dim collect As Action(Of TreeNodeCollection) = Sub(c)
+                                                           For Each n As TreeNode In c
+                                                               all.Add(n)
+                                                               collect(n.Nodes)
+                                                           Next
+                                                       End Sub
+        collect(tree.Nodes)
+        Return all
+    End Function
+
     Public Function Cells(ByVal grid As DataGridView, ByVal column As String) As String()
         Return grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(column).Value)).ToArray()
     End Function
