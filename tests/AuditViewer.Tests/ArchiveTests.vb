@@ -7,17 +7,13 @@ Imports System.Reflection
 <Collection("UI")>
 Public Class ArchiveTests
 
-    Private Shared Function Child(ByVal main As frmMain) As frmWinCCAuditChild
-        Return CType(main.ActiveMdiChild, frmWinCCAuditChild)
-    End Function
-
     <Fact>
     Public Sub SoundArchiveOpensWithGreenLightAndTabsFilterByAuditType()
         Dim archive As String = TestData.WriteArchive(TestData.AuditRows())
         Ui.Run(Sub()
                    Dim main As frmMain = Ui.StartMain()
                    TestData.OpenArchive(main, archive)
-                   Dim c As frmWinCCAuditChild = Child(main)
+                   Dim c As frmWinCCAuditChild = TestData.Child(main)
                    Assert.Empty(Ui.Messages)
                    Assert.Equal(10, c.dgAllAudits.RowCount)
                    Assert.Equal("10 records", main.ToolStripStatusLabel2.Text)
@@ -60,10 +56,10 @@ Public Class ArchiveTests
                    main.dtpFromDate.Value = New DateTime(2026, 12, 3)
                    main.dtpToDate.Value = New DateTime(2026, 12, 6, 23, 0, 0)
                    main.mnuToolsQuery.PerformClick()
-                   Assert.Equal({"3", "4", "5", "6"}, TestData.Cells(Child(main).dgAllAudits, "Nr"))
+                   Assert.Equal({"3", "4", "5", "6"}, TestData.Cells(TestData.Child(main).dgAllAudits, "Nr"))
                    main.cboxDateTimeFilter.Checked = False
                    main.mnuToolsQuery.PerformClick()
-                   Assert.Equal(10, Child(main).dgAllAudits.RowCount)
+                   Assert.Equal(10, TestData.Child(main).dgAllAudits.RowCount)
                End Sub)
     End Sub
 
@@ -73,7 +69,7 @@ Public Class ArchiveTests
         Ui.Run(Sub()
                    Dim main As frmMain = Ui.StartMain()
                    TestData.OpenArchive(main, archive)
-                   Dim c As frmWinCCAuditChild = Child(main)
+                   Dim c As frmWinCCAuditChild = TestData.Child(main)
                    c.dgAllAudits.Columns("UserName").Width = 5
                    Ui.Click(main.tbColumnAutosize)
                    Assert.True(c.dgAllAudits.Columns("UserName").Width > 30)
@@ -90,7 +86,7 @@ Public Class ArchiveTests
             Ui.Run(Sub()
                        Dim main As frmMain = Ui.StartMain()
                        TestData.OpenArchive(main, archive)
-                       Dim c As frmWinCCAuditChild = Child(main)
+                       Dim c As frmWinCCAuditChild = TestData.Child(main)
                        GetType(DataGridView).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c.dgAllAudits, {New MouseEventArgs(MouseButtons.Right, 1, c.dgAllAudits.RowHeadersWidth + 10, c.dgAllAudits.ColumnHeadersHeight \ 2, 0)})
                        Dim items As List(Of ToolStripMenuItem) = c.ContextMenuColumns.Items.Cast(Of ToolStripMenuItem)().ToList()
                        Assert.Equal(20, items.Count)
@@ -117,7 +113,7 @@ Public Class ArchiveTests
         Ui.Run(Sub()
                    Dim main As frmMain = Ui.StartMain()
                    TestData.OpenArchive(main, archive)
-                   Child(main).Tabcontrol1.SelectedTab = Child(main).dcConfiguration
+                   TestData.Child(main).Tabcontrol1.SelectedTab = TestData.Child(main).dcConfiguration
                    Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree("Excel.Application")
                    Try
                        Ui.Click(main.tbExportExcel)
@@ -144,7 +140,7 @@ Public Class ArchiveTests
                    Dim main As frmMain = Ui.StartMain()
                    TestData.OpenArchive(main, archive)
                    Dim pages As Integer
-                   AddHandler Child(main).PrintDocument1.PrintPage, Sub(s, e) pages += 1
+                   AddHandler TestData.Child(main).PrintDocument1.PrintPage, Sub(s, e) pages += 1
                    Ui.AnswerCommonDialog(Sub(d) d.Close())
                    main.mnuFilePrint.PerformClick()
                    Assert.True(pages > 1)
@@ -169,8 +165,8 @@ Public Class ArchiveTests
                    main.FontDialog.Font = New Drawing.Font(Drawing.FontFamily.GenericMonospace, 14)
                    Ui.AnswerCommonDialog(Sub(d) d.AcceptButton.PerformClick())
                    main.mnuToolsChangeFont.PerformClick()
-                   Assert.Equal(14, Child(main).dgAllAudits.Font.Size)
-                   Assert.NotEqual(14, Child(main).dgConfiguration.Font.Size)
+                   Assert.Equal(14, TestData.Child(main).dgAllAudits.Font.Size)
+                   Assert.NotEqual(14, TestData.Child(main).dgConfiguration.Font.Size)
                End Sub)
     End Sub
 
@@ -181,7 +177,7 @@ Public Class ArchiveTests
         Ui.Run(Sub()
                    Dim main As frmMain = Ui.StartMain()
                    TestData.OpenArchive(main, archive)
-                   Dim archiveChild As frmWinCCAuditChild = Child(main)
+                   Dim archiveChild As frmWinCCAuditChild = TestData.Child(main)
                    Ui.Answer(Of Explorer1)(Sub(d)
                                                d.tcSource.SelectedTab = d.tpFlex
                                                d.txtFlexFile.Text = flex
@@ -189,7 +185,7 @@ Public Class ArchiveTests
                                                d.btnOK.PerformClick()
                                            End Sub)
                    main.mnuFileSelectDatabase.PerformClick()
-                   Dim flexChild As frmWinCCAuditChild = Child(main)
+                   Dim flexChild As frmWinCCAuditChild = TestData.Child(main)
                    Assert.Equal(2, flexChild.dgAllAudits.RowCount)
                    Assert.False(main.pnDateTimeFilter.Visible)
                    archiveChild.Activate()

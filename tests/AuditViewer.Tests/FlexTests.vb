@@ -105,14 +105,7 @@ Public Class FlexTests
                    Dim c As frmWinCCAuditChild = OpenFlex(main, file, ";")
                    c.Tabcontrol1.SelectedTab = c.dcCustom
                    Assert.DoesNotContain("Checksum", c.lvWhere.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
-                   For Each field As String In {"TimeStamp", "UserName"}
-                       c.lvSelectFields.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = field).Checked = True
-                   Next
-                   Dim where As ListViewItem = c.lvWhere.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "UserName")
-                   where.Checked = True
-                   CType(c.lvWhere.Controls(where.Index).Controls(0), ComboBox).SelectedItem = "<>"
-                   c.lvWhere.Controls(where.Index + c.lvWhere.Items.Count).Controls(0).Text = "user0"
-                   c.ToolStripButton3.PerformClick()
+                   TestData.BuildQuery(c, {"TimeStamp", "UserName"}, "UserName", "<>", "user0")
                    Assert.Equal("SELECT TOP 1000 TimeStamp,UserName FROM [Audit.csv] WHERE UserName <> 'user0'", c.txtUserQuery.Text)
                    c.ToolStripButton4.PerformClick()
                    Assert.Equal({"user1", "user2", "user3", "user4"}, TestData.Cells(c.dgCustom, "UserName"))

@@ -24,10 +24,6 @@ Public Class SqlTests
         main.mnuFileSelectDatabase.PerformClick()
     End Sub
 
-    Private Shared Function Child(ByVal main As frmMain) As frmWinCCAuditChild
-        Return CType(main.ActiveMdiChild, frmWinCCAuditChild)
-    End Function
-
     ''' <summary>
     ''' A click on the image left of the node's label, where the tree shows its mark.
     ''' </summary>
@@ -44,7 +40,7 @@ Public Class SqlTests
         Ui.Run(Sub()
                    Dim main As frmMain = Ui.StartMain()
                    OpenDatabase(main, "WinCC_Audit_Test")
-                   Dim c As frmWinCCAuditChild = Child(main)
+                   Dim c As frmWinCCAuditChild = TestData.Child(main)
                    Assert.Empty(Ui.Messages)
                    Assert.Equal("Audit View " & AuditViewer.ChildNum & " - WinCC_Audit_Test", c.Text)
                    Assert.True(main.pnFilterCriteria.Visible)
@@ -76,7 +72,7 @@ Public Class SqlTests
                    Assert.Equal("False", main.SelectedFilterList("1"))
                    main.mnuToolsQuery.PerformClick()
                    ' One call per marked category, merged in the order of the categories.
-                   Assert.Equal({"10", "2", "4", "5", "6", "7", "8", "9"}, TestData.Cells(Child(main).dgAllAudits, "Nr").OrderBy(Function(n) n).ToArray())
+                   Assert.Equal({"10", "2", "4", "5", "6", "7", "8", "9"}, TestData.Cells(TestData.Child(main).dgAllAudits, "Nr").OrderBy(Function(n) n).ToArray())
                    ClickMark(main, "Filter Criteria")
                    Assert.Equal(1, tree.Nodes(0).ImageIndex)
                    ClickMark(main, "Filter Criteria")
@@ -95,7 +91,7 @@ Public Class SqlTests
                    main.dtpFromDate.Value = New DateTime(2026, 12, 3)
                    main.dtpToDate.Value = New DateTime(2026, 12, 6, 23, 0, 0)
                    main.mnuToolsQuery.PerformClick()
-                   Assert.Equal({"6", "5", "4", "3"}, TestData.Cells(Child(main).dgAllAudits, "Nr"))
+                   Assert.Equal({"6", "5", "4", "3"}, TestData.Cells(TestData.Child(main).dgAllAudits, "Nr"))
                End Sub)
     End Sub
 
@@ -105,16 +101,9 @@ Public Class SqlTests
         Ui.Run(Sub()
                    Dim main As frmMain = Ui.StartMain()
                    OpenDatabase(main, "WinCC_Audit_Test")
-                   Dim c As frmWinCCAuditChild = Child(main)
+                   Dim c As frmWinCCAuditChild = TestData.Child(main)
                    c.Tabcontrol1.SelectedTab = c.dcCustom
-                   For Each field As String In {"Nr", "UserName"}
-                       c.lvSelectFields.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = field).Checked = True
-                   Next
-                   Dim where As ListViewItem = c.lvWhere.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = "AuditType")
-                   where.Checked = True
-                   CType(c.lvWhere.Controls(where.Index).Controls(0), ComboBox).SelectedItem = "="
-                   c.lvWhere.Controls(where.Index + c.lvWhere.Items.Count).Controls(0).Text = "CS"
-                   c.ToolStripButton3.PerformClick()
+                   TestData.BuildQuery(c, {"Nr", "UserName"}, "AuditType", "=", "CS")
                    Assert.Equal("SELECT TOP 1000 Nr,UserName FROM WinCC_Audit_Trails WHERE AuditType = 'CS'", c.txtUserQuery.Text)
                    c.ToolStripButton4.PerformClick()
                    Assert.Equal({"1", "2", "3"}, TestData.Cells(c.dgCustom, "Nr"))
@@ -138,7 +127,7 @@ Public Class SqlTests
         Ui.Run(Sub()
                    Dim main As frmMain = Ui.StartMain()
                    OpenDatabase(main, "WinCC_Audit_NoUser")
-                   Dim c As frmWinCCAuditChild = Child(main)
+                   Dim c As frmWinCCAuditChild = TestData.Child(main)
                    c.Tabcontrol1.SelectedTab = c.dcCustom
                    c.txtUserQuery.Text = "SELECT TOP 5 * FROM WinCC_Audit_Trails ORDER BY DateTime DESC"
                    c.ToolStripButton4.PerformClick()
@@ -153,7 +142,7 @@ Public Class SqlTests
                    Dim main As frmMain = Ui.StartMain()
                    OpenDatabase(main, "WinCC_Audit_Test", "nobody")
                    Assert.Contains(Ui.Messages, Function(m) m.Contains("Login failed for user 'nobody'."))
-                   Assert.Equal(0, Child(main).dgAllAudits.RowCount)
+                   Assert.Equal(0, TestData.Child(main).dgAllAudits.RowCount)
                End Sub)
     End Sub
 

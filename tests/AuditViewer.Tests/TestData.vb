@@ -107,6 +107,25 @@ Public Module TestData
         Return all
     End Function
 
+    Public Function Child(ByVal main As frmMain) As frmWinCCAuditChild
+        Return CType(main.ActiveMdiChild, frmWinCCAuditChild)
+    End Function
+
+    ''' <summary>
+    ''' Fills the Custom tab's query builder: the fields to select and one where row with its
+    ''' operator and value, then moves the query below into the text box.
+    ''' </summary>
+    Public Sub BuildQuery(ByVal c As frmWinCCAuditChild, ByVal fields As String(), ByVal whereField As String, ByVal op As String, ByVal value As String)
+        For Each field As String In fields
+            c.lvSelectFields.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = field).Checked = True
+        Next
+        Dim where As ListViewItem = c.lvWhere.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = whereField)
+        where.Checked = True
+        CType(c.lvWhere.Controls(where.Index).Controls(0), ComboBox).SelectedItem = op
+        c.lvWhere.Controls(where.Index + c.lvWhere.Items.Count).Controls(0).Text = value
+        c.ToolStripButton3.PerformClick()
+    End Sub
+
     Public Function Cells(ByVal grid As DataGridView, ByVal column As String) As String()
         Return grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(column).Value)).ToArray()
     End Function
