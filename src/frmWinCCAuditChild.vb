@@ -742,8 +742,9 @@ Public Class frmWinCCAuditChild
 
             ' A row that would cross the bottom margin is not printed on this page. nRowPos is
             ' left unchanged, so the same row becomes the first row under the header on the next
-            ' page.
-            If nTopOffset + nHeight >= e.MarginBounds.Height + e.MarginBounds.Top Then
+            ' page. nTopOffset is still the top of the row above or of the header, so the row to
+            ' draw ends two heights below it.
+            If nTopOffset + 2 * nHeight > e.MarginBounds.Height + e.MarginBounds.Top Then
 
                 Call DrawFooter(e, nRowsPerPage)
                 NewPage = True
@@ -935,26 +936,32 @@ Public Class frmWinCCAuditChild
                 Case "dcAllAudits"
 
                     Me.dgAllAudits.Font = newfont.Font
+                    Me.dgAllAudits.DefaultCellStyle.Font = newfont.Font
 
                 Case "dcConfiguration"
 
                     Me.dgConfiguration.Font = newfont.Font
+                    Me.dgConfiguration.DefaultCellStyle.Font = newfont.Font
 
                 Case "dcRuntime"
 
                     Me.dgRuntime.Font = newfont.Font
+                    Me.dgRuntime.DefaultCellStyle.Font = newfont.Font
 
                 Case "dcDocumentControl"
 
                     Me.dgDocumentControl.Font = newfont.Font
+                    Me.dgDocumentControl.DefaultCellStyle.Font = newfont.Font
 
                 Case "dcWinCCAudit"
 
                     Me.dgWinCCAudit.Font = newfont.Font
+                    Me.dgWinCCAudit.DefaultCellStyle.Font = newfont.Font
 
                 Case "dcCustom"
 
                     Me.dgCustom.Font = newfont.Font
+                    Me.dgCustom.DefaultCellStyle.Font = newfont.Font
 
             End Select
 
@@ -1383,9 +1390,9 @@ Public Class frmWinCCAuditChild
                 Next
 
                 'Last minute check
-                If SqlString = "SELECT " Then
+                If SqlString = "SELECT TOP " & Main.QueryCount & " " Then
 
-                    SqlString &= "TOP " & Main.QueryCount & " *"
+                    SqlString &= "*"
 
                 End If
 
@@ -1495,7 +1502,7 @@ Public Class frmWinCCAuditChild
                     ' For a temp copy, the original file name is swapped for the copy's name in
                     ' both the query and the path. Replace is case-sensitive, so the query must
                     ' spell the file name exactly as ConnectionFileName.
-                    Me.dsCustom = db.DataSetwithDataAdapterODBC(Me.tmpConnectionString, Replace(Me.txtUserQuery.Text, Me.ConnectionFileName, "\" & "tmpAuditTrail_" & myChildNum & ".csv"), Replace(Me.ConnectionFilePathName, Me.ConnectionFileName, "\" & "tmpAuditTrail_" & myChildNum & ".csv"))
+                    Me.dsCustom = db.DataSetwithDataAdapterODBC(Me.tmpConnectionString, Replace(Me.txtUserQuery.Text, Me.ConnectionFileName, "tmpAuditTrail_" & myChildNum & ".csv"), Replace(Me.ConnectionFilePathName, Me.ConnectionFileName, "\" & "tmpAuditTrail_" & myChildNum & ".csv"))
                 End If
 
             Else
@@ -1755,7 +1762,7 @@ Public Class frmWinCCAuditChild
     ''' <summary>
     ''' In archive mode every grid is bound to the same dtResults, so they share one DefaultView,
     ''' and setting RowFilter changes all of them. The filter for the newly selected tab is
-    ''' therefore reapplied on every switch. Runtime here shows only OA rows.
+    ''' therefore reapplied on every switch.
     ''' </summary>
     Private Sub Tabcontrol1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Tabcontrol1.SelectedIndexChanged
 
@@ -1769,7 +1776,7 @@ Public Class frmWinCCAuditChild
                     Me.dtResults.DefaultView.RowFilter = "AuditType = 'CS'"
                     Me.dgConfiguration.DataSource = Me.dtResults
                 Case "dcRuntime"
-                    Me.dtResults.DefaultView.RowFilter = "AuditType = 'OA'"
+                    Me.dtResults.DefaultView.RowFilter = "AuditType = 'RT' OR AuditType = 'OA'"
                     Me.dgRuntime.DataSource = Me.dtResults
                 Case "dcDocumentControl"
                     Me.dtResults.DefaultView.RowFilter = "AuditType = 'DC'"
@@ -2133,7 +2140,7 @@ Public Class frmWinCCAuditChild
 
     ''' <summary>
     ''' Uses a new DataView, so the grids' own RowFilters are untouched, and ToTable returns a copy
-    ''' holding only the matching rows. Runtime here means OA rows only. The lookup of "results"
+    ''' holding only the matching rows. The lookup of "results"
     ''' also finds "Results", because DataSet name lookups ignore case when a single table matches.
     ''' Archive windows keep their rows only in dsAllAudits, so a tab without its own data set
     ''' filters those.
@@ -2148,7 +2155,7 @@ Public Class frmWinCCAuditChild
             Case "dcConfiguration"
                 dv.RowFilter = "AuditType = 'CS'"
             Case "dcRuntime"
-                dv.RowFilter = "AuditType = 'OA'"
+                dv.RowFilter = "AuditType = 'RT' OR AuditType = 'OA'"
             Case "dcDocumentControl"
                 dv.RowFilter = "AuditType = 'DC'"
             Case "dcWinCCAudit"

@@ -24,6 +24,8 @@ Public Class ArchiveTests
                    Assert.True(main.tbPrintPreview.Enabled)
                    c.Tabcontrol1.SelectedTab = c.dcConfiguration
                    Assert.Equal({"CS", "CS", "CS"}, TestData.Cells(c.dgConfiguration, "AuditType"))
+                   c.Tabcontrol1.SelectedTab = c.dcRuntime
+                   Assert.Equal({"RT", "RT", "OA", "OA"}, TestData.Cells(c.dgRuntime, "AuditType"))
                    c.Tabcontrol1.SelectedTab = c.dcDocumentControl
                    Assert.Equal({"DC", "DC"}, TestData.Cells(c.dgDocumentControl, "AuditType"))
                    Assert.Equal("2 records", main.ToolStripStatusLabel2.Text)
@@ -113,7 +115,7 @@ Public Class ArchiveTests
         Ui.Run(Sub()
                    Dim main As frmMain = Ui.StartMain()
                    TestData.OpenArchive(main, archive)
-                   TestData.Child(main).Tabcontrol1.SelectedTab = TestData.Child(main).dcConfiguration
+                   TestData.Child(main).Tabcontrol1.SelectedTab = TestData.Child(main).dcRuntime
                    Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree("Excel.Application")
                    Try
                        Ui.Click(main.tbExportExcel)
@@ -127,7 +129,7 @@ Public Class ArchiveTests
                End Sub)
         Dim lines As String() = File.ReadAllLines(book)
         Assert.StartsWith("Nr,DateTime,", lines(0))
-        Assert.Equal({"1", "2", "3"}, lines.Skip(1).Select(Function(l) l.Split(","c)(0)).ToArray())
+        Assert.Equal({"4", "5", "6", "7"}, lines.Skip(1).Select(Function(l) l.Split(","c)(0)).ToArray())
     End Sub
 
     <Fact>
@@ -139,8 +141,17 @@ Public Class ArchiveTests
         Ui.Run(Sub()
                    Dim main As frmMain = Ui.StartMain()
                    TestData.OpenArchive(main, archive)
-                   Dim pages As Integer
-                   AddHandler TestData.Child(main).PrintDocument1.PrintPage, Sub(s, e) pages += 1
+                   Dim c As frmWinCCAuditChild = TestData.Child(main)
+                   Dim pages, rowsBefore As Integer
+                   Dim overruns As New List(Of Integer)
+                   ' Runs after the window's own PrintPage: the header and the rows it drew on
+                   ' this page, one row height each, must end within the bottom margin.
+                   AddHandler c.PrintDocument1.PrintPage, Sub(s, e)
+                                                              pages += 1
+                                                              Dim rowPos As Integer = CInt(PrintState(c, "nRowPos"))
+                                                              overruns.Add(e.MarginBounds.Top + (rowPos - rowsBefore + 1) * CInt(PrintState(c, "nHeight")) - e.MarginBounds.Bottom)
+                                                              rowsBefore = If(e.HasMorePages, rowPos, 0)
+                                                          End Sub
                    Ui.AnswerCommonDialog(Sub(d) d.Close())
                    main.mnuFilePrint.PerformClick()
                    Assert.True(pages > 1)
@@ -151,10 +162,15 @@ Public Class ArchiveTests
                                                     End Sub)
                    Ui.Click(main.tbPrintPreview)
                    Assert.True(pages > 1)
+                   Assert.All(overruns, Sub(o) Assert.True(o <= 0))
                    Assert.Empty(Ui.Messages)
                End Sub)
         Assert.True(Ui.WaitFor(Function() Directory.Exists(pdfFolder) AndAlso Directory.GetFiles(pdfFolder, "*.pdf").Any(Function(f) File.GetLastWriteTime(f) > started)))
     End Sub
+
+    Private Shared Function PrintState(ByVal c As frmWinCCAuditChild, ByVal name As String) As Object
+        Return GetType(frmWinCCAuditChild).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(c)
+    End Function
 
     <Fact>
     Public Sub ChangeFontAppliesTheChosenFontToTheCurrentGrid()
@@ -165,7 +181,7 @@ Public Class ArchiveTests
                    main.FontDialog.Font = New Drawing.Font(Drawing.FontFamily.GenericMonospace, 14)
                    Ui.AnswerCommonDialog(Sub(d) d.AcceptButton.PerformClick())
                    main.mnuToolsChangeFont.PerformClick()
-                   Assert.Equal(14, TestData.Child(main).dgAllAudits.Font.Size)
+                   Assert.Equal(14, TestData.Child(main).dgAllAudits.Rows(0).Cells(0).InheritedStyle.Font.Size)
                    Assert.NotEqual(14, TestData.Child(main).dgConfiguration.Font.Size)
                End Sub)
     End Sub

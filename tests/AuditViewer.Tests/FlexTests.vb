@@ -76,6 +76,10 @@ Public Class FlexTests
                    Assert.Empty(Ui.Messages)
                    Assert.Contains("[tmpAuditTrail_" & AuditViewer.ChildNum & ".csv]", main.tslSQL.ToolTipText)
                    Assert.Equal({Stamp(4), Stamp(3), Stamp(2), Stamp(1), Stamp(0)}, TestData.Cells(c.dgAllAudits, "TimeStamp"))
+                   c.Tabcontrol1.SelectedTab = c.dcCustom
+                   c.ToolStripButton4.PerformClick()
+                   Assert.Empty(Ui.Messages)
+                   Assert.Equal(5, c.dgCustom.RowCount)
                End Sub)
     End Sub
 

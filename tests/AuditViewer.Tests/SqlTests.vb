@@ -103,6 +103,8 @@ Public Class SqlTests
                    OpenDatabase(main, "WinCC_Audit_Test")
                    Dim c As frmWinCCAuditChild = TestData.Child(main)
                    c.Tabcontrol1.SelectedTab = c.dcCustom
+                   TestData.BuildQuery(c, {}, "AuditType", "=", "CS")
+                   Assert.Equal("SELECT TOP 1000 * FROM WinCC_Audit_Trails WHERE AuditType = 'CS'", c.txtUserQuery.Text)
                    TestData.BuildQuery(c, {"Nr", "UserName"}, "AuditType", "=", "CS")
                    Assert.Equal("SELECT TOP 1000 Nr,UserName FROM WinCC_Audit_Trails WHERE AuditType = 'CS'", c.txtUserQuery.Text)
                    c.ToolStripButton4.PerformClick()
