@@ -931,37 +931,39 @@ Public Class frmWinCCAuditChild
     Public Function SetFont(ByVal newfont As FontDialog) As Boolean
         'apply selected font
         Try
+            ' A copy, since Mono's FontDialog disposes the font it handed out once another is picked in it.
+            Dim chosenFont As Font = New Font(newfont.Font, newfont.Font.Style)
             Select Case CType(Me.Tabcontrol1.SelectedTab.Name, String)
 
                 Case "dcAllAudits"
 
-                    Me.dgAllAudits.Font = newfont.Font
-                    Me.dgAllAudits.DefaultCellStyle.Font = newfont.Font
+                    Me.dgAllAudits.Font = chosenFont
+                    Me.dgAllAudits.DefaultCellStyle.Font = chosenFont
 
                 Case "dcConfiguration"
 
-                    Me.dgConfiguration.Font = newfont.Font
-                    Me.dgConfiguration.DefaultCellStyle.Font = newfont.Font
+                    Me.dgConfiguration.Font = chosenFont
+                    Me.dgConfiguration.DefaultCellStyle.Font = chosenFont
 
                 Case "dcRuntime"
 
-                    Me.dgRuntime.Font = newfont.Font
-                    Me.dgRuntime.DefaultCellStyle.Font = newfont.Font
+                    Me.dgRuntime.Font = chosenFont
+                    Me.dgRuntime.DefaultCellStyle.Font = chosenFont
 
                 Case "dcDocumentControl"
 
-                    Me.dgDocumentControl.Font = newfont.Font
-                    Me.dgDocumentControl.DefaultCellStyle.Font = newfont.Font
+                    Me.dgDocumentControl.Font = chosenFont
+                    Me.dgDocumentControl.DefaultCellStyle.Font = chosenFont
 
                 Case "dcWinCCAudit"
 
-                    Me.dgWinCCAudit.Font = newfont.Font
-                    Me.dgWinCCAudit.DefaultCellStyle.Font = newfont.Font
+                    Me.dgWinCCAudit.Font = chosenFont
+                    Me.dgWinCCAudit.DefaultCellStyle.Font = chosenFont
 
                 Case "dcCustom"
 
-                    Me.dgCustom.Font = newfont.Font
-                    Me.dgCustom.DefaultCellStyle.Font = newfont.Font
+                    Me.dgCustom.Font = chosenFont
+                    Me.dgCustom.DefaultCellStyle.Font = chosenFont
 
             End Select
 

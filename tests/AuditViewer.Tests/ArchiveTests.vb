@@ -181,8 +181,18 @@ Public Class ArchiveTests
                    main.FontDialog.Font = New Drawing.Font(Drawing.FontFamily.GenericMonospace, 14)
                    Ui.AnswerCommonDialog(Sub(d) d.AcceptButton.PerformClick())
                    main.mnuToolsChangeFont.PerformClick()
-                   Assert.Equal(14, TestData.Child(main).dgAllAudits.Rows(0).Cells(0).InheritedStyle.Font.Size)
-                   Assert.NotEqual(14, TestData.Child(main).dgConfiguration.Font.Size)
+                   Dim c As frmWinCCAuditChild = TestData.Child(main)
+                   Assert.Equal(14, c.dgAllAudits.Rows(0).Cells(0).InheritedStyle.Font.Size)
+                   Assert.NotEqual(14, c.dgConfiguration.Font.Size)
+                   ' Another pick in the dialog must leave the first grid's font usable.
+                   Ui.AnswerCommonDialog(Sub(d)
+                                             CType(GetType(FontDialog).GetField("underlinedCheckBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(main.FontDialog), CheckBox).Checked = True
+                                             d.AcceptButton.PerformClick()
+                                         End Sub)
+                   c.Tabcontrol1.SelectedTab = c.dcConfiguration
+                   main.mnuToolsChangeFont.PerformClick()
+                   Assert.True(c.dgConfiguration.Rows(0).Cells(0).InheritedStyle.Font.Underline)
+                   Assert.True(TextRenderer.MeasureText("x", c.dgAllAudits.Rows(0).Cells(0).InheritedStyle.Font).Width > 0)
                End Sub)
     End Sub
 

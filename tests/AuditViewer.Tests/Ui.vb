@@ -135,6 +135,8 @@ Public Module Ui
             Dim i As Integer = Answers.FindIndex(Function(a) a.Key.IsInstanceOfType(f))
             If i >= 0 Then
                 Answered.Add(f)
+                ' A common dialog shows the same form each time: once hidden it may be answered again.
+                AddHandler f.VisibleChanged, Sub() If Not f.Visible Then Answered.Remove(f)
                 Dim answer As Action(Of Form) = Answers(i).Value
                 Answers.RemoveAt(i)
                 ' Posted, so that the dialogs the answer itself opens are answered too.
