@@ -204,14 +204,7 @@ Public Class ArchiveTests
                    Dim main As frmMain = Ui.StartMain()
                    TestData.OpenArchive(main, archive)
                    Dim archiveChild As frmWinCCAuditChild = TestData.Child(main)
-                   Ui.Answer(Of Explorer1)(Sub(d)
-                                               d.tcSource.SelectedTab = d.tpFlex
-                                               d.txtFlexFile.Text = flex
-                                               d.cboDelimiter.SelectedItem = "Tab"
-                                               d.btnOK.PerformClick()
-                                           End Sub)
-                   main.mnuFileSelectDatabase.PerformClick()
-                   Dim flexChild As frmWinCCAuditChild = TestData.Child(main)
+                   Dim flexChild As frmWinCCAuditChild = TestData.OpenFlex(main, flex, "Tab")
                    Assert.Equal(2, flexChild.dgAllAudits.RowCount)
                    Assert.False(main.pnDateTimeFilter.Visible)
                    archiveChild.Activate()

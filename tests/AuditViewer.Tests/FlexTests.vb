@@ -17,18 +17,6 @@ Public Class FlexTests
         Return Times(i).ToString("M/d/yyyy h:mm:ss tt", CultureInfo.InvariantCulture)
     End Function
 
-    Private Shared Function OpenFlex(ByVal main As frmMain, ByVal file As String, ByVal delimiter As String, Optional ByVal recipe As Boolean = False) As frmWinCCAuditChild
-        Ui.Answer(Of Explorer1)(Sub(d)
-                                    d.tcSource.SelectedTab = d.tpFlex
-                                    d.txtFlexFile.Text = file
-                                    d.cboDelimiter.SelectedItem = delimiter
-                                    d.chkRecipe.Checked = recipe
-                                    d.btnOK.PerformClick()
-                                End Sub)
-        main.mnuFileSelectDatabase.PerformClick()
-        Return CType(main.ActiveMdiChild, frmWinCCAuditChild)
-    End Function
-
     <Fact>
     Public Sub SemicolonFileShowsTheNewestRowsWithinTheTopLimitWithoutChecksum()
         Dim file As String = TestData.WriteFlexFile("Audit.csv", ";", Encoding.UTF8, Times)
@@ -36,7 +24,7 @@ Public Class FlexTests
             AuditViewer.QueryCount = 3
             Ui.Run(Sub()
                        Dim main As frmMain = Ui.StartMain()
-                       Dim c As frmWinCCAuditChild = OpenFlex(main, file, ";")
+                       Dim c As frmWinCCAuditChild = TestData.OpenFlex(main, file, ";")
                        Assert.Empty(Ui.Messages)
                        Assert.Equal({Stamp(4), Stamp(3), Stamp(2)}, TestData.Cells(c.dgAllAudits, "TimeStamp"))
                        Assert.False(c.dgAllAudits.Columns("Checksum").Visible)
@@ -54,7 +42,7 @@ Public Class FlexTests
         Dim file As String = TestData.WriteFlexFile("Audit.csv", ",", Encoding.UTF8, Times)
         Ui.Run(Sub()
                    Dim main As frmMain = Ui.StartMain()
-                   Dim c As frmWinCCAuditChild = OpenFlex(main, file, ",")
+                   Dim c As frmWinCCAuditChild = TestData.OpenFlex(main, file, ",")
                    Assert.Equal(5, c.dgAllAudits.RowCount)
                    main.cboxDateTimeFilter.Checked = True
                    main.dtpFromDate.Value = Times(1)
@@ -72,7 +60,7 @@ Public Class FlexTests
         Dim file As String = TestData.WriteFlexFile("Audit.v2.csv", ";", Encoding.UTF8, Times)
         Ui.Run(Sub()
                    Dim main As frmMain = Ui.StartMain()
-                   Dim c As frmWinCCAuditChild = OpenFlex(main, file, ";")
+                   Dim c As frmWinCCAuditChild = TestData.OpenFlex(main, file, ";")
                    Assert.Empty(Ui.Messages)
                    Assert.Contains("[tmpAuditTrail_" & AuditViewer.ChildNum & ".csv]", main.tslSQL.ToolTipText)
                    Assert.Equal({Stamp(4), Stamp(3), Stamp(2), Stamp(1), Stamp(0)}, TestData.Cells(c.dgAllAudits, "TimeStamp"))
@@ -90,11 +78,11 @@ Public Class FlexTests
         IO.File.WriteAllLines(recipe, {"Name" & vbTab & "Value" & vbTab & "Unit" & vbTab & "Checksum", "Speed" & vbTab & "12" & vbTab & "rpm" & vbTab & "C1", "Heat" & vbTab & "80" & vbTab & "C" & vbTab & "C2"}, Encoding.Unicode)
         Ui.Run(Sub()
                    Dim main As frmMain = Ui.StartMain()
-                   Dim c As frmWinCCAuditChild = OpenFlex(main, file, "Tab")
+                   Dim c As frmWinCCAuditChild = TestData.OpenFlex(main, file, "Tab")
                    Assert.Equal({Stamp(4), Stamp(3), Stamp(2), Stamp(1), Stamp(0)}, TestData.Cells(c.dgAllAudits, "TimeStamp"))
                    Assert.False(c.dgAllAudits.Columns.Contains("Checksum"))
                    Assert.DoesNotContain(c.dcCustom, c.Tabcontrol1.TabPages.Cast(Of TabPage)())
-                   c = OpenFlex(main, recipe, "Tab", recipe:=True)
+                   c = TestData.OpenFlex(main, recipe, "Tab", recipe:=True)
                    Assert.False(c.dgAllAudits.ColumnHeadersVisible)
                    Assert.Equal({"Heat", "80", "C"}, c.dgAllAudits.Rows(0).Cells.Cast(Of DataGridViewCell)().Select(Function(x) CStr(x.Value)).ToArray())
                    Assert.Equal(2, c.dgAllAudits.RowCount)
@@ -106,7 +94,7 @@ Public Class FlexTests
         Dim file As String = TestData.WriteFlexFile("Audit.csv", ";", Encoding.UTF8, Times)
         Ui.Run(Sub()
                    Dim main As frmMain = Ui.StartMain()
-                   Dim c As frmWinCCAuditChild = OpenFlex(main, file, ";")
+                   Dim c As frmWinCCAuditChild = TestData.OpenFlex(main, file, ";")
                    c.Tabcontrol1.SelectedTab = c.dcCustom
                    Assert.DoesNotContain("Checksum", c.lvWhere.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
                    TestData.BuildQuery(c, {"TimeStamp", "UserName"}, "UserName", "<>", "user0")

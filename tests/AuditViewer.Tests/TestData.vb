@@ -93,6 +93,22 @@ Public Module TestData
     End Sub
 
     ''' <summary>
+    ''' Opens a flex file through File > Select Database, the flex page of the source dialog, and
+    ''' returns its window.
+    ''' </summary>
+    Public Function OpenFlex(ByVal main As frmMain, ByVal file As String, ByVal delimiter As String, Optional ByVal recipe As Boolean = False) As frmWinCCAuditChild
+        Ui.Answer(Of Explorer1)(Sub(d)
+                                    d.tcSource.SelectedTab = d.tpFlex
+                                    d.txtFlexFile.Text = file
+                                    d.cboDelimiter.SelectedItem = delimiter
+                                    d.chkRecipe.Checked = recipe
+                                    d.btnOK.PerformClick()
+                                End Sub)
+        main.mnuFileSelectDatabase.PerformClick()
+        Return Child(main)
+    End Function
+
+    ''' <summary>
     ''' Every node of the tree, parents before their children.
     ''' </summary>
     Public Function Nodes(ByVal tree As TreeView) As List(Of TreeNode)
