@@ -20,11 +20,6 @@ Public Class frmMain
     Private Sub frmMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         Try
-            ' Writes to HKEY_LOCAL_MACHINE, which depends on the process's rights. It is first in
-            ' the Try, so if it throws, the window settings are not saved and the temp folder is
-            ' not deleted.
-            SaveSettingString(Registry.LocalMachine, "SOFTWARE\Microsoft\Jet\4.0\Engines\Text", "Format", "CSVDelimited")
-
             My.Settings.Default.MainFormWindowState = Me.WindowState
             ' Bounds are stored only in the Normal state. Maximized or minimized bounds would
             ' otherwise replace the last restored size.
@@ -41,6 +36,11 @@ Public Class frmMain
             If My.Computer.FileSystem.DirectoryExists(tmpAuditPath) Then
                 My.Computer.FileSystem.DeleteDirectory(tmpAuditPath, FileIO.DeleteDirectoryOption.DeleteAllContents)
             End If
+
+            ' Writes to HKEY_LOCAL_MACHINE, which depends on the process's rights. It is last in
+            ' the Try, so if it throws, the window settings are saved and the temp folder is
+            ' deleted all the same.
+            SaveSettingString(Registry.LocalMachine, "SOFTWARE\Microsoft\Jet\4.0\Engines\Text", "Format", "CSVDelimited")
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error in frmMain_FormClosing", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -220,7 +220,7 @@ Public Class frmMain
             Me.mnuLanguage.Text = m_ResourceManager.GetString("mnuLanguage.Text")
 
             ' Resource Key: mnuLanguageLanguage
-            Me.mnuLanguageLanguage.Text = m_ResourceManager.GetString("mnuLanguage.Text")
+            Me.mnuLanguageLanguage.Text = m_ResourceManager.GetString("mnuLanguageLanguage.Text")
             Me.mnuLanguageLanguage.Tag = m_ResourceManager.GetString("mnuLanguageLanguage.Tag")
 
             ' Resource Key: mnuLanguageEnglish
@@ -540,12 +540,12 @@ Public Class frmMain
                 If DirectCast(tmpChild, frmWinCCAuditChild).DateFilter = True Then
                     ' Setting CheckState raises cboxDateTimeFilter_CheckedChanged, which copies
                     ' the pickers' current values (possibly left over from the previously active
-                    ' child) into this child. The two date assignments below must stay after this
-                    ' line so the child's own stored range wins.
-                    cboxDateTimeFilter.CheckState = CheckState.Checked
-                    cboxDateTimeFilter.Text = m_ResourceManager.GetString("cboxDateTimeFilter_on.Text")
+                    ' child) into this child. The two date assignments must stay before that line
+                    ' so the child's own stored range is what it copies.
                     dtpFromDate.Value = DirectCast(tmpChild, frmWinCCAuditChild).FromDate
                     dtpToDate.Value = DirectCast(tmpChild, frmWinCCAuditChild).ToDate
+                    cboxDateTimeFilter.CheckState = CheckState.Checked
+                    cboxDateTimeFilter.Text = m_ResourceManager.GetString("cboxDateTimeFilter_on.Text")
                 Else
                     ' This raises CheckedChanged when the state actually changes. The handler then
                     ' sets the child's DateFilter to False and resets its FromDate.
