@@ -108,8 +108,9 @@ Public Class clsArchiveReader
                 End If
 
 
-                ' Try to avoid memory problems by limiting string occurence
-                ReDim textBytes(Strings.Len(currentRowString) + _
+                ' Try to avoid memory problems by limiting string occurence. The row is sized in
+                ' bytes, since a character can take more than one.
+                ReDim textBytes(Encoding.Default.GetByteCount(currentRowString) + _
                                  fByte * (Strings.Len(lastCheckSum) + 1) + _
                                  lByte * (Strings.Len(currentRowNumber) + 1))
 
@@ -122,7 +123,7 @@ Public Class clsArchiveReader
                 If lByte = 1 Then
                     Encoding.Default.GetBytes(currentRowNumber).CopyTo(textBytes, _
                                                                         fByte * (Strings.Len(lastCheckSum) + 1) + _
-                                                                        Strings.Len(currentRowString) + 1)
+                                                                        Encoding.Default.GetByteCount(currentRowString) + 1)
                 End If
 
                 textBytes(textBytes.GetLength(0) - 1) = 0
@@ -143,8 +144,9 @@ Public Class clsArchiveReader
             MessageBox.Show(ex.Message, "Error in CheckArchiveIntegrity", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
 
-            oXmlReader.Close()
             Return -1
+        Finally
+            oXmlReader.Close()
         End Try
 
     End Function
@@ -240,6 +242,8 @@ Public Class clsArchiveReader
 
                             Catch ex As Exception
                                 MsgBox("Error: " & ex.Message)
+                                oLocalRow.Delete()
+                                nRowNr -= 1
                             End Try
                         End If
 
@@ -255,11 +259,11 @@ Exitfor:
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error in ReadData", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
-            oXmlReader.Close()
             Return Nothing
+        Finally
+            oXmlReader.Close()
         End Try
 
-        oXmlReader.Close()
         Return oDataTable
 
     End Function
