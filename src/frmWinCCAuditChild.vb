@@ -333,9 +333,8 @@ Public Class frmWinCCAuditChild
 
                 'used for stored procedures only
                 myFilterDatetimeTypeFrom = Format(Me.FromDate, "yyyy-MM-dd HH:mm:ss") & ".000"
-                ' The stored procedure gets both bounds with .000, so its upper limit stops at the
-                ' start of the To second.
-                myFilterDatetimeTypeTo = Format(Me.ToDate, "yyyy-MM-dd HH:mm:ss") & ".000"
+                ' The stored procedure gets the same bounds, .000 and .999.
+                myFilterDatetimeTypeTo = Format(Me.ToDate, "yyyy-MM-dd HH:mm:ss") & ".999"
 
             End If
 
@@ -633,8 +632,8 @@ Public Class frmWinCCAuditChild
 
                 .Document = Me.PrintDocument1
                 .Size = New System.Drawing.Size(600, 400)
-                .Top = (System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height - 600) \ 2
-                .Left = (System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width - 400) \ 2
+                .Top = (System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height - 400) \ 2
+                .Left = (System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width - 600) \ 2
                 .ShowDialog()
 
             End With
@@ -644,8 +643,9 @@ Public Class frmWinCCAuditChild
             With Me.PrintDialog1
 
                 .Document = Me.PrintDocument1
-                .ShowDialog()
-                Me.PrintDocument1.Print()
+                If .ShowDialog() = DialogResult.OK Then
+                    Me.PrintDocument1.Print()
+                End If
 
             End With
 
@@ -793,7 +793,9 @@ Public Class frmWinCCAuditChild
 
                         If oColumnTypes(i) Is GetType(DataGridViewTextBoxColumn) OrElse oColumnTypes(i) Is GetType(DataGridViewLinkColumn) Then
 
-                            e.Graphics.DrawString(oCell.Value.ToString, oCell.InheritedStyle.Font, New SolidBrush(oCell.InheritedStyle.ForeColor), New RectangleF(oColumnLefts(i), nTopOffset, oColumnWidths(i), nHeight), oStringFormat)
+                            Using oBrush As New SolidBrush(oCell.InheritedStyle.ForeColor)
+                                e.Graphics.DrawString(oCell.Value.ToString, oCell.InheritedStyle.Font, oBrush, New RectangleF(oColumnLefts(i), nTopOffset, oColumnWidths(i), nHeight), oStringFormat)
+                            End Using
 
                         ElseIf oColumnTypes(i) Is GetType(DataGridViewButtonColumn) Then
 
@@ -860,7 +862,7 @@ Public Class frmWinCCAuditChild
         Dim sPageNo As String = "Page " & Me.nPageNo.ToString
 
         ' Right Align - User Name
-        e.Graphics.DrawString(Me.sUserName, Me.dg.Font, Brushes.Black, e.MarginBounds.Left + (e.MarginBounds.Width - e.Graphics.MeasureString(sPageNo, Me.dg.Font, e.MarginBounds.Width).Width), e.MarginBounds.Top + e.MarginBounds.Height + 7)
+        e.Graphics.DrawString(Me.sUserName, Me.dg.Font, Brushes.Black, e.MarginBounds.Left + (e.MarginBounds.Width - e.Graphics.MeasureString(Me.sUserName, Me.dg.Font, e.MarginBounds.Width).Width), e.MarginBounds.Top + e.MarginBounds.Height + 7)
 
         ' Left Align - Date/Time
         e.Graphics.DrawString(Now.ToLongDateString & " " & Now.ToShortTimeString, Me.dg.Font, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Top + e.MarginBounds.Height + 7)
@@ -1269,7 +1271,7 @@ Public Class frmWinCCAuditChild
 
             Else
 
-                myDataGridView.ContextMenu = Nothing
+                myDataGridView.ContextMenuStrip = Nothing
 
             End If
 
