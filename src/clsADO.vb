@@ -23,6 +23,7 @@ Public Class clsADO
             If dbConnection.State <> ConnectionState.Open Then
                 Dim iRet As Integer = RestoreReadOnlyUser()
                 If iRet <> -1 Then
+                    MessageBox.Show(ex.Message, "Error in DataSetwithDataAdapter", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return Nothing
                 End If
             End If
@@ -154,10 +155,12 @@ Public Class clsADO
         Try
             dataAdapater.Fill(dbDataSet, "Results")
 
-            ' Check if the Summary count is available to be removed
-            If dbDataSet.Tables("Results").Rows(0).Item(0).Equals("$RT_COUNT$") Then
+            ' Check if the Summary count is available to be removed. Else the last row goes only
+            ' when it is the summary or the one row past QueryCount that TOP QueryCount + 1 gives.
+            If dbDataSet.Tables("Results").Rows.Count = 0 Then
+            ElseIf dbDataSet.Tables("Results").Rows(0).Item(0).Equals("$RT_COUNT$") Then
                 dbDataSet.Tables("Results").Rows.RemoveAt(0)
-            Else
+            ElseIf dbDataSet.Tables("Results").Rows.Count > QueryCount Or dbDataSet.Tables("Results").Rows(dbDataSet.Tables("Results").Rows.Count - 1).Item(0).Equals("$RT_COUNT$") Then
                 dbDataSet.Tables("Results").Rows.RemoveAt(dbDataSet.Tables("Results").Rows.Count - 1)
             End If
         Catch ex As Exception
@@ -346,6 +349,8 @@ Public Class clsADO
                         dbAdapter.Fill(dtTemp)
                         'Merging Tables
                         dtResults.Merge(dtTemp, True)
+                        ' The key needs the columns, which the first merge brings.
+                        If dtResults.PrimaryKey.Length = 0 Then dtResults.PrimaryKey = New DataColumn() {dtResults.Columns("Nr")}
                     End If
                     dbAdapter = Nothing
                     dtTemp.Clear()
