@@ -198,7 +198,7 @@ Public Class FilterCriteriaTreeViewUserControl
                             tnClicked.Parent.ImageIndex = 2
                         End If
                     End If
-                Else
+                ElseIf Not tnClicked.Parent Is Nothing Then
                     ' A clicked leaf updates its parent the same way.
                     canCheck = True
                     For Each tNode As TreeNode In tnClicked.Parent.Nodes

@@ -47,10 +47,12 @@ Public Class ListViewBoundPanel
             Me.Visible = True
         End If
 
+        ' The columns' widths, shifted by the row's own left edge, which is negative when the
+        ' list is scrolled to the right.
         For i = 0 To _CollumnNumber - 1
-            Left = Left + Owner.Columns(i).Width + Owner.GetItemRect(i).Left
+            Left = Left + Owner.Columns(i).Width
         Next
-        Me.Left = Left
+        Me.Left = Left + _OwnerListItem.Bounds.Left
         ' After the loop i equals _CollumnNumber, so the width is the target column's own; for
         ' column 2 the loop sums columns 0 and 1.
         Me.Width = Owner.Columns(i).Width

@@ -25,7 +25,7 @@ Module Module_ADS
             ByVal hTemplateFile As IntPtr) As SafeFileHandle
 
     Private Declare Auto Function DeleteFile Lib "kernel32.dll" _
-       (ByVal lpFileName As String) As Long
+       (ByVal lpFileName As String) As Integer
 
     Private Structure SECURITY_ATTRIBUTES
         Public nLength As Integer

@@ -76,6 +76,7 @@ Public Class clsSMO
                     colDB.Add(local_DB.PrimaryFilePath)
                 End If
             Next
+            GetAuditDBInfo = True
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(ex.Message, "Error in GetAuditDBInfo", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Stop)
         End Try
