@@ -9,7 +9,10 @@ Public Class ArchiveTests
 
     <Fact>
     Public Sub SoundArchiveOpensWithGreenLightAndTabsFilterByAuditType()
-        Dim archive As String = TestData.WriteArchive(TestData.AuditRows())
+        Dim rows As List(Of String()) = TestData.AuditRows()
+        ' A character of two bytes, which the checksum is made over.
+        rows(0)(16) = "Prüfung"
+        Dim archive As String = TestData.WriteArchive(rows)
         Ui.Run(Sub()
                    Dim main As frmMain = Ui.StartMain()
                    TestData.OpenArchive(main, archive)
@@ -59,6 +62,16 @@ Public Class ArchiveTests
                    main.dtpToDate.Value = New DateTime(2026, 12, 6, 23, 0, 0)
                    main.mnuToolsQuery.PerformClick()
                    Assert.Equal({"3", "4", "5", "6"}, TestData.Cells(TestData.Child(main).dgAllAudits, "Nr"))
+                   ' Another window picks other dates and switches its filter off again: the first
+                   ' keeps its own range when it is active again.
+                   Dim first As frmWinCCAuditChild = TestData.Child(main)
+                   TestData.OpenArchive(main, archive)
+                   main.cboxDateTimeFilter.Checked = True
+                   main.dtpFromDate.Value = New DateTime(2026, 12, 8)
+                   main.cboxDateTimeFilter.Checked = False
+                   first.Activate()
+                   main.mnuToolsQuery.PerformClick()
+                   Assert.Equal({"3", "4", "5", "6"}, TestData.Cells(first.dgAllAudits, "Nr"))
                    main.cboxDateTimeFilter.Checked = False
                    main.mnuToolsQuery.PerformClick()
                    Assert.Equal(10, TestData.Child(main).dgAllAudits.RowCount)
@@ -153,6 +166,9 @@ Public Class ArchiveTests
                                                               rowsBefore = If(e.HasMorePages, rowPos, 0)
                                                           End Sub
                    Ui.AnswerCommonDialog(Sub(d) d.Close())
+                   main.mnuFilePrint.PerformClick()
+                   Assert.Equal(0, pages)
+                   Ui.AnswerCommonDialog(Sub(d) d.AcceptButton.PerformClick())
                    main.mnuFilePrint.PerformClick()
                    Assert.True(pages > 1)
                    pages = 0

@@ -48,10 +48,7 @@ Public Class FlexTests
                    main.dtpFromDate.Value = Times(1)
                    main.dtpToDate.Value = Times(3)
                    main.mnuToolsQuery.PerformClick()
-                   Dim shown As String() = TestData.Cells(c.dgAllAudits, "TimeStamp")
-                   Assert.NotEmpty(shown)
-                   Assert.All(shown, Sub(s) Assert.Contains(s, {Stamp(1), Stamp(2), Stamp(3)}))
-                   Assert.Equal(Stamp(3), shown(0))
+                   Assert.Equal({Stamp(3), Stamp(2), Stamp(1)}, TestData.Cells(c.dgAllAudits, "TimeStamp"))
                End Sub)
     End Sub
 
@@ -109,7 +106,7 @@ Public Class FlexTests
                    Assert.Contains(Ui.Messages, Function(m) m.Contains("Unknown column 'Foo'"))
                    c.txtUserQuery.Text = "SELECT TOP 3 UserName FROM [Audit.csv] ORDER BY TimeStamp DESC"
                    c.ToolStripButton4.PerformClick()
-                   Assert.Equal({"user4", "user3"}, TestData.Cells(c.dgCustom, "UserName"))
+                   Assert.Equal({"user4", "user3", "user2"}, TestData.Cells(c.dgCustom, "UserName"))
                End Sub)
     End Sub
 

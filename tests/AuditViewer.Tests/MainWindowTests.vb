@@ -65,6 +65,7 @@ Public Class MainWindowTests
                        main.mnuFileSelectDatabase.PerformClick()
                        Assert.Contains("localhost,14999", servers)
                        Assert.Equal({"WinCC_Audit_Plant"}, databases)
+                       Assert.True(New clsSMO().GetAuditDBInfo(New Collection(), "localhost,14999"))
                        Dim opened As Boolean
                        Ui.Answer(Of Explorer1)(Sub(d)
                                                    opened = True
@@ -167,6 +168,23 @@ Public Class MainWindowTests
                    main = Ui.StartMain()
                    Assert.Equal(New Drawing.Rectangle(60, 50, 820, 610), main.Bounds)
                    Assert.Equal(Resource("mnuFile.Text", "fr"), main.mnuFile.Text)
+                   ' When the Jet key cannot be written, the settings and the temp folder are seen to first.
+                   Dim values As String = "/etc/mono/registry/LocalMachine/software/microsoft/jet/4.0/engines/text/values.xml"
+                   File.Delete(values)
+                   Directory.CreateDirectory(values)
+                   Try
+                       main.Bounds = New Drawing.Rectangle(70, 60, 830, 620)
+                       Directory.CreateDirectory(AuditViewer.tmpAuditPath)
+                       main.mnuFileExit.PerformClick()
+                       AuditViewer.My.Forms.frmMain = Nothing
+                   Finally
+                       Directory.Delete(values)
+                   End Try
+                   Assert.Contains(Ui.Messages, Function(m) m.Contains("values.xml"))
+                   Assert.False(Directory.Exists(AuditViewer.tmpAuditPath))
+                   AuditViewer.My.Settings.Reload()
+                   main = Ui.StartMain()
+                   Assert.Equal(New Drawing.Rectangle(70, 60, 830, 620), main.Bounds)
                    main.mnuLanguageEnglish.PerformClick()
                    Ui.CloseMain()
                End Sub)

@@ -14,7 +14,9 @@ Public Class SqlServerFixture
 
     Public Sub New()
         Dim data As String = TestData.NewFolder()
-        File.Copy(TestData.WriteArchive(TestData.AuditRows()), Path.Combine(data, "WinCC_Audit_Test.xml"))
+        Dim rows As List(Of String()) = TestData.AuditRows()
+        rows(5)(1) &= ".500"
+        File.Copy(TestData.WriteArchive(rows), Path.Combine(data, "WinCC_Audit_Test.xml"))
         File.WriteAllText(Path.Combine(data, "WinCC_Audit_Test.users"), "WinCCAuditViewer")
         File.Copy(TestData.WriteArchive(TestData.AuditRows()), Path.Combine(data, "WinCC_Audit_NoUser.xml"))
         Dim listener As New TcpListener(IPAddress.Loopback, 0)

@@ -89,7 +89,8 @@ Public Class SqlTests
                    OpenDatabase(main, "WinCC_Audit_Test")
                    main.cboxDateTimeFilter.Checked = True
                    main.dtpFromDate.Value = New DateTime(2026, 12, 3)
-                   main.dtpToDate.Value = New DateTime(2026, 12, 6, 23, 0, 0)
+                   ' Record 6 is stamped half a second into the To time's second.
+                   main.dtpToDate.Value = New DateTime(2026, 12, 6, 10, 5, 0)
                    main.mnuToolsQuery.PerformClick()
                    Assert.Equal({"6", "5", "4", "3"}, TestData.Cells(TestData.Child(main).dgAllAudits, "Nr"))
                End Sub)
@@ -107,6 +108,13 @@ Public Class SqlTests
                    Assert.Equal("SELECT TOP 1000 * FROM WinCC_Audit_Trails WHERE AuditType = 'CS'", c.txtUserQuery.Text)
                    TestData.BuildQuery(c, {"Nr", "UserName"}, "AuditType", "=", "CS")
                    Assert.Equal("SELECT TOP 1000 Nr,UserName FROM WinCC_Audit_Trails WHERE AuditType = 'CS'", c.txtUserQuery.Text)
+                   ' Scrolled to the right, the value box stays over its row's Value cell.
+                   Dim scroll As ScrollBar = CType(GetType(ListView).GetField("h_scroll", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(c.lvWhere), ScrollBar)
+                   scroll.Value = scroll.Maximum \ 2
+                   c.lvWhere.Refresh()
+                   Dim row As ListViewItem = c.lvWhere.Items(0)
+                   Assert.True(row.Bounds.Left < 0)
+                   Assert.Equal(row.SubItems(2).Bounds.Left, c.lvWhere.Controls(c.lvWhere.Items.Count).Left)
                    c.ToolStripButton4.PerformClick()
                    Assert.Equal({"1", "2", "3"}, TestData.Cells(c.dgCustom, "Nr"))
                    Assert.Equal(2, c.dgCustom.ColumnCount)
