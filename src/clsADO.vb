@@ -160,7 +160,7 @@ Public Class clsADO
             If dbDataSet.Tables("Results").Rows.Count = 0 Then
             ElseIf dbDataSet.Tables("Results").Rows(0).Item(0).Equals("$RT_COUNT$") Then
                 dbDataSet.Tables("Results").Rows.RemoveAt(0)
-            ElseIf dbDataSet.Tables("Results").Rows.Count > QueryCount Or dbDataSet.Tables("Results").Rows(dbDataSet.Tables("Results").Rows.Count - 1).Item(0).Equals("$RT_COUNT$") Then
+            ElseIf dbDataSet.Tables("Results").Rows.Count = QueryCount + 1 Or dbDataSet.Tables("Results").Rows(dbDataSet.Tables("Results").Rows.Count - 1).Item(0).Equals("$RT_COUNT$") Then
                 dbDataSet.Tables("Results").Rows.RemoveAt(dbDataSet.Tables("Results").Rows.Count - 1)
             End If
         Catch ex As Exception
