@@ -67,7 +67,7 @@ Public Class FilterCriteriaTreeViewUserControl
             treXml.CheckBoxes = False
             treXml.ImageList = frmMain.ImageList2
 
-            strFileName = AppDomain.CurrentDomain.BaseDirectory.ToString() & "_WinCC_DB_Filter\FilterCriteria.xml"
+            strFileName = AppDomain.CurrentDomain.BaseDirectory & "_WinCC_DB_Filter\FilterCriteria.xml"
             xmlDoc.Load(strFileName)
             treXml.Nodes.Clear()
             ' The root takes the document element's name, then is relabelled. It starts selected
@@ -108,8 +108,8 @@ Public Class FilterCriteriaTreeViewUserControl
             For i = 0 To nodeList.Count - 1
                 xNode = inXmlNode.ChildNodes(i)
                 Dim t As New TreeNode
-                t.Text = xNode.Attributes("description").Value.ToString
-                t.Name = xNode.Attributes("key").Value.ToString
+                t.Text = xNode.Attributes("description").Value
+                t.Name = xNode.Attributes("key").Value
 
                 inTreeNode.Nodes.Add(t)
                 ' Index i matches the node just added because children are appended in XML order
@@ -123,8 +123,8 @@ Public Class FilterCriteriaTreeViewUserControl
             ' A leaf reapplies its own attributes. This changes anything only for a root element
             ' with no children.
             If inXmlNode.Attributes.Count > 0 Then
-                inTreeNode.Text = inXmlNode.Attributes("description").Value.ToString
-                inTreeNode.Name = inXmlNode.Attributes("key").Value.ToString
+                inTreeNode.Text = inXmlNode.Attributes("description").Value
+                inTreeNode.Name = inXmlNode.Attributes("key").Value
             End If
         End If
     End Sub
@@ -149,12 +149,12 @@ Public Class FilterCriteriaTreeViewUserControl
     End Sub
 
     Private Sub treXml_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles treXml.MouseDown
-        Dim ts As Object = DirectCast(sender, TreeView)
+        Dim ts As TreeView = DirectCast(sender, TreeView)
         Dim tnClicked As TreeNode = ts.GetNodeAt(e.X, e.Y)
         Dim canCheck As Boolean
         If tnClicked Is Nothing = False Then
 
-            Dim r As Object = tnClicked.Bounds
+            Dim r As Rectangle = tnClicked.Bounds
             ' The hit area is a 16-pixel strip ending one pixel left of the label, where the node
             ' image is drawn. For example, a label at X=40 gives X 23 to 38.
             r.X -= 17

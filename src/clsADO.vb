@@ -326,7 +326,7 @@ Public Class clsADO
                 dtResults.PrimaryKey = primaryKeyColumn
                 'Enumerating through all the filtervalues
                 For Each tmpKey In filterList.Keys
-                    If filterList(tmpKey).ToString = "True" Then
+                    If filterList(tmpKey) = "True" Then
                         'Filling parameter
                         selFilterIdx = tmpKey
                         For counter = 0 To 9

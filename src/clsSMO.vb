@@ -72,7 +72,7 @@ Public Class clsSMO
                 If InStr(1, local_DB.Name, "WinCC_Audit", CompareMethod.Text) Then
                     ' Each match adds two items, the name and then the primary file path, so
                     ' readers take the collection in pairs.
-                    colDB.Add(local_DB.Name.ToString)
+                    colDB.Add(local_DB.Name)
                     colDB.Add(local_DB.PrimaryFilePath)
                 End If
             Next

@@ -490,7 +490,7 @@ Public Class frmWinCCAuditChild
                         ' are removed from the end until QueryCount remain, which keeps the first
                         ' rows in the order the procedure returned them. With QueryCount 1000 and
                         ' 1200 rows, the last 200 are removed.
-                        If CLng(Main.QueryCount) >= 5000 Then
+                        If Main.QueryCount >= 5000 Then
 
                             dsAllAudits.Tables.Add(myResultTable)
 
@@ -498,9 +498,9 @@ Public Class frmWinCCAuditChild
 
                             Try
 
-                                If myResultTable.Rows.Count > CInt(Main.QueryCount) Then
+                                If myResultTable.Rows.Count > Main.QueryCount Then
 
-                                    While myResultTable.Rows.Count > CInt(Main.QueryCount)
+                                    While myResultTable.Rows.Count > Main.QueryCount
 
                                         myResultTable.Rows.RemoveAt(myResultTable.Rows.Count - 1)
 
@@ -892,7 +892,7 @@ Public Class frmWinCCAuditChild
         Try
 
             'retrieve DataGridView object on current ChildFrame
-            Select Case CType(Me.Tabcontrol1.SelectedTab.Name, String)
+            Select Case Me.Tabcontrol1.SelectedTab.Name
 
                 Case "dcAllAudits"
 
@@ -935,7 +935,7 @@ Public Class frmWinCCAuditChild
         Try
             ' A copy, since Mono's FontDialog disposes the font it handed out once another is picked in it.
             Dim chosenFont As Font = New Font(newfont.Font, newfont.Font.Style)
-            Select Case CType(Me.Tabcontrol1.SelectedTab.Name, String)
+            Select Case Me.Tabcontrol1.SelectedTab.Name
 
                 Case "dcAllAudits"
 
@@ -980,7 +980,7 @@ Public Class frmWinCCAuditChild
     Public Function AutosizeColumns() As Boolean
 
         Try
-            Select Case CType(Me.Tabcontrol1.SelectedTab.Name, String)
+            Select Case Me.Tabcontrol1.SelectedTab.Name
 
                 Case "dcAllAudits"
 
@@ -1032,7 +1032,7 @@ Public Class frmWinCCAuditChild
 
             End If
 
-            Select Case CType(Me.Tabcontrol1.SelectedTab.Name, String)
+            Select Case Me.Tabcontrol1.SelectedTab.Name
 
                 Case "dcAllAudits"
 
@@ -1199,7 +1199,7 @@ Public Class frmWinCCAuditChild
                 'Columns 
                 For Each myDc As System.Data.DataColumn In dt.Columns
 
-                    .Range(Chr(col) & "1").Value = myDc.ColumnName.ToString
+                    .Range(Chr(col) & "1").Value = myDc.ColumnName
                     .Range(Chr(col) & "1").Font.Bold = True
                     col = col + 1
 
@@ -1255,9 +1255,9 @@ Public Class frmWinCCAuditChild
 
                 For Each myColumn In myDataGridView.Columns
 
-                    If myColumn.Name.ToString <> "Checksum" Then
+                    If myColumn.Name <> "Checksum" Then
 
-                        myItem = CType(Me.ContextMenuColumns.Items.Add(myColumn.Name.ToString), ToolStripMenuItem)
+                        myItem = CType(Me.ContextMenuColumns.Items.Add(myColumn.Name), ToolStripMenuItem)
 
                         If myColumn.Visible = True Then
                             myItem.Checked = True
@@ -1316,7 +1316,7 @@ Public Class frmWinCCAuditChild
 
                 For Each mydgc In CType(sender, DataGridView).Columns
 
-                    If mydgc.Name.ToString = "Checksum" Then
+                    If mydgc.Name = "Checksum" Then
 
                         mydgc.Visible = False
 
@@ -1663,7 +1663,7 @@ Public Class frmWinCCAuditChild
 
         With Me.Tabcontrol1.SelectedTab
 
-            Select Case CType(.Name, String)
+            Select Case .Name
 
                 Case "dcAllAudits"
 
@@ -1772,7 +1772,7 @@ Public Class frmWinCCAuditChild
 
         If Me.dtResults IsNot Nothing Then
 
-            Select Case CType(Me.Tabcontrol1.SelectedTab.Name, String)
+            Select Case Me.Tabcontrol1.SelectedTab.Name
                 Case "dcAllAudits"
                     Me.dtResults.DefaultView.RowFilter = ""
                     Me.dgAllAudits.DataSource = Me.dtResults
@@ -1804,7 +1804,7 @@ Public Class frmWinCCAuditChild
 
             myItem = CType(e.ClickedItem, ToolStripMenuItem)
 
-            Select Case CType(Me.Tabcontrol1.SelectedTab.Name, String)
+            Select Case Me.Tabcontrol1.SelectedTab.Name
                 Case "dcAllAudits"
 
                     ' The item's Checked state is the column's visibility when the menu was built,
@@ -2153,7 +2153,7 @@ Public Class frmWinCCAuditChild
 
         Dim dv As DataView = New DataView(If(ds, Me.dsAllAudits).Tables("results"))
 
-        Select Case CType(Me.Tabcontrol1.SelectedTab.Name, String)
+        Select Case Me.Tabcontrol1.SelectedTab.Name
             Case "dcAllAudits"
                 dv.RowFilter = ""
             Case "dcConfiguration"
