@@ -73,8 +73,7 @@ Public Class FilterCriteriaTreeViewUserControl
             ' The root takes the document element's name, then is relabelled. It starts selected
             ' like every node AddNode creates.
             treXml.Nodes.Add(xmlDoc.DocumentElement.Name)
-            Dim mn As New TreeNode()
-            mn = treXml.Nodes(0)
+            Dim mn As TreeNode = treXml.Nodes(0)
             mn.Text = "Filter Criteria"
             mn.ImageIndex = 1
             AddNode(xmlDoc.DocumentElement, mn)
@@ -100,7 +99,6 @@ Public Class FilterCriteriaTreeViewUserControl
     Private Sub AddNode(ByVal inXmlNode As XmlNode, ByVal inTreeNode As TreeNode)
 
         Dim xNode As XmlNode
-        Dim tNode As TreeNode
         Dim nodeList As XmlNodeList
         Dim i As Integer
         If inXmlNode.HasChildNodes Then
@@ -112,12 +110,9 @@ Public Class FilterCriteriaTreeViewUserControl
                 t.Name = xNode.Attributes("key").Value
 
                 inTreeNode.Nodes.Add(t)
-                ' Index i matches the node just added because children are appended in XML order
-                ' to a fresh node.
-                tNode = inTreeNode.Nodes(i)
-                tNode.ImageIndex = 1
+                t.ImageIndex = 1
 
-                AddNode(xNode, tNode)
+                AddNode(xNode, t)
             Next
         Else
             ' A leaf reapplies its own attributes. This changes anything only for a root element

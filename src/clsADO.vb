@@ -282,7 +282,6 @@ Public Class clsADO
             dbCommand.CommandType = CommandType.StoredProcedure
             Dim selFilterIdx As Integer
             Dim counter As Integer
-            Dim tmpCommand As String = String.Empty
             Dim filterstring(10) As String
             filterstring(0) = "@WinCCExplorer"
             filterstring(1) = "@Alarms"

@@ -117,7 +117,6 @@ Public Class frmWinCCAuditChild
                 Tabcontrol1.TabPages.Remove(Me.dcCustom)
 
                 Dim oAr = New clsArchiveReader(Main.sDatabaseLocation)
-                myColumn = New DataColumn()
 
                 ' Items 0 to 19 of the archive reader go into both lists. No operator or value
                 ' panels are created for them.
@@ -232,13 +231,11 @@ Public Class frmWinCCAuditChild
                     ' RunQueryBuilder reads them by exactly these positions. Each loop also adds
                     ' one empty subitem, which gives every row the cells for columns 1 and 2 that
                     ' the panels cover.
-                    Dim lvItem As New ListViewItem
+                    Dim lvItem As ListViewItem
                     For Each lvItem In Me.lvWhere.Items
                         Dim lvbp As New ListViewBoundPanel
-                        Dim lvsi As New ListViewItem.ListViewSubItem
                         Dim cmb As New ComboBox
                         cmb.DropDownStyle = ComboBoxStyle.DropDownList
-                        Dim txt As New TextBox
                         lvItem.SubItems.Add("")
                         cmb.Dock = DockStyle.Fill
                         cmb.Items.Add(">")
@@ -256,7 +253,6 @@ Public Class frmWinCCAuditChild
 
                     For Each lvItem In Me.lvWhere.Items
                         Dim lvbp As New ListViewBoundPanel
-                        Dim lvsi As New ListViewItem.ListViewSubItem
                         Dim txt As New TextBox
                         lvItem.SubItems.Add("")
                         txt.Dock = DockStyle.Fill
@@ -472,9 +468,6 @@ Public Class frmWinCCAuditChild
 
             ElseIf Not Me.IsArchive Then
 
-                Dim myIsFilterSelected As Boolean = False
-                Dim myDBFilterLabel As String = ""
-                Dim myDBFilterName As String = String.Empty
                 dsAllAudits = New DataSet
 
                 ' With no filter list from the main form, nothing is loaded and no message
@@ -698,7 +691,6 @@ Public Class frmWinCCAuditChild
         Dim oCell As DataGridViewCell
         Dim nWidth, i, nTopOffset, nLeftOffset, nRowsPerPage As Short
         Dim oButtonImage As Bitmap
-        Dim oCheckBoxImage As Bitmap
         Dim oCheckBoxBitMap As Bitmap
         Dim oCheckBoxGraphic As Graphics
         Dim oComboBoxImage As Bitmap
@@ -1347,7 +1339,6 @@ Public Class frmWinCCAuditChild
         Dim and_needed As Boolean
         Dim comma_needed As Boolean
         Dim myDB As New clsADO
-        Dim myString As String
         Dim SqlString As String
 
         Try
@@ -1452,9 +1443,7 @@ Public Class frmWinCCAuditChild
 
             Next
 
-            myString = SqlString
-
-            Return myString
+            Return SqlString
 
         Catch ex As Exception
 
