@@ -144,8 +144,8 @@ Public Class FilterCriteriaTreeViewUserControl
     End Sub
 
     Private Sub treXml_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles treXml.MouseDown
-        Dim ts As TreeView = DirectCast(sender, TreeView)
-        Dim tnClicked As TreeNode = ts.GetNodeAt(e.X, e.Y)
+        Dim trSender As TreeView = CType(sender, TreeView)
+        Dim tnClicked As TreeNode = trSender.GetNodeAt(e.X, e.Y)
         Dim canCheck As Boolean
         If tnClicked Is Nothing = False Then
 

@@ -159,8 +159,8 @@ Public Class clsArchiveReader
         Dim oLocalRow As DataRow
         Dim sRowValue As String
 
-        Dim bFrom As DateTime
-        Dim bTo As DateTime
+        Dim dFrom As DateTime
+        Dim dTo As DateTime
 
         Try
             If oXmlReader Is Nothing Then
@@ -230,11 +230,11 @@ Public Class clsArchiveReader
 
                         If bDateFilter Then
                             Try
-                                bFrom = Format(CDate(dFromDate), "yyyy-MM-dd HH:mm:ss.fff")
-                                bTo = Format(CDate(dToDate), "yyyy-MM-dd HH:mm:ss.fff")
+                                dFrom = Format(CDate(dFromDate), "yyyy-MM-dd HH:mm:ss.fff")
+                                dTo = Format(CDate(dToDate), "yyyy-MM-dd HH:mm:ss.fff")
                                 Dim rDate As DateTime = Format(CDate(oLocalRow(AttributeNames(1))), "yyyy-MM-dd HH:mm:ss.fff")
-                                If (DateTime.Compare(bFrom, rDate) <= 0 And _
-                                       DateTime.Compare(rDate, bTo) <= 0) Then
+                                If (DateTime.Compare(dFrom, rDate) <= 0 And _
+                                       DateTime.Compare(rDate, dTo) <= 0) Then
                                 Else
                                     oLocalRow.Delete()
                                     nRowNr -= 1

@@ -358,17 +358,17 @@ Public Class frmWinCCAuditChild
             End If
 
             Try
-                Dim an As IO.StreamReader
+                Dim sr As IO.StreamReader
                 ' A .csv name is read with the default reader encoding, and anything else as
                 ' UTF-16 (Encoding.Unicode). The header is read from the file the query runs on:
                 ' the file itself or its temp copy. A failure is swallowed.
                 If Microsoft.VisualBasic.Right(tmpFileName, 4) = ".csv" Then
-                    an = My.Computer.FileSystem.OpenTextFileReader(tmpFileName)
+                    sr = My.Computer.FileSystem.OpenTextFileReader(tmpFileName)
                 Else
-                    an = My.Computer.FileSystem.OpenTextFileReader(tmpFileName, System.Text.Encoding.Unicode)
+                    sr = My.Computer.FileSystem.OpenTextFileReader(tmpFileName, System.Text.Encoding.Unicode)
                 End If
-                sHeaderLine = an.ReadLine
-                an.Close()
+                sHeaderLine = sr.ReadLine
+                sr.Close()
             Catch ex As Exception
             End Try
 
@@ -1281,9 +1281,9 @@ Public Class frmWinCCAuditChild
 
             ' Repositions every bound panel over its subitem each time the list raises pPaint.
             ' Every control in lvWhere.Controls must be a ListViewBoundPanel, or this cast throws.
-            For Each oef As ListViewBoundPanel In Me.lvWhere.Controls
+            For Each lvbp As ListViewBoundPanel In Me.lvWhere.Controls
 
-                oef.Bound(Me.lvWhere)
+                lvbp.Bound(Me.lvWhere)
 
             Next
 
@@ -1979,7 +1979,7 @@ Public Class frmWinCCAuditChild
 
             Try
 
-                Dim u() As String
+                Dim aWidthVisible() As String
                 Dim myDGC As DataGridViewColumn
 
                 Select Case sender.name.tostring
@@ -1991,9 +1991,9 @@ Public Class frmWinCCAuditChild
                                 For Each myDGC In CType(sender, DataGridView).Columns
                                     ' Each entry must have the "width,visible" form that
                                     ' StoreDataGridViewFormat writes.
-                                    u = Microsoft.VisualBasic.Split(myCollection.Item(i), ",")
-                                    myDGC.Width = CType(u(0), Integer)
-                                    myDGC.Visible = CType(u(1), Boolean)
+                                    aWidthVisible = Microsoft.VisualBasic.Split(myCollection.Item(i), ",")
+                                    myDGC.Width = CType(aWidthVisible(0), Integer)
+                                    myDGC.Visible = CType(aWidthVisible(1), Boolean)
                                     i = i + 1
                                 Next
                             End If
@@ -2004,9 +2004,9 @@ Public Class frmWinCCAuditChild
                             Dim myCollection As System.Collections.Specialized.StringCollection = My.Settings.ConfigurationColumnFormat
                             If myCollection.Count > 0 Then
                                 For Each myDGC In CType(sender, DataGridView).Columns
-                                    u = Microsoft.VisualBasic.Split(myCollection.Item(i), ",")
-                                    myDGC.Width = CType(u(0), Integer)
-                                    myDGC.Visible = CType(u(1), Boolean)
+                                    aWidthVisible = Microsoft.VisualBasic.Split(myCollection.Item(i), ",")
+                                    myDGC.Width = CType(aWidthVisible(0), Integer)
+                                    myDGC.Visible = CType(aWidthVisible(1), Boolean)
                                     i = i + 1
                                 Next
                             End If
@@ -2017,9 +2017,9 @@ Public Class frmWinCCAuditChild
                             Dim myCollection As System.Collections.Specialized.StringCollection = My.Settings.RuntimeColumnFormat
                             If myCollection.Count > 0 Then
                                 For Each myDGC In CType(sender, DataGridView).Columns
-                                    u = Microsoft.VisualBasic.Split(myCollection.Item(i), ",")
-                                    myDGC.Width = CType(u(0), Integer)
-                                    myDGC.Visible = CType(u(1), Boolean)
+                                    aWidthVisible = Microsoft.VisualBasic.Split(myCollection.Item(i), ",")
+                                    myDGC.Width = CType(aWidthVisible(0), Integer)
+                                    myDGC.Visible = CType(aWidthVisible(1), Boolean)
                                     i = i + 1
                                 Next
                             End If
@@ -2030,9 +2030,9 @@ Public Class frmWinCCAuditChild
                             Dim myCollection As System.Collections.Specialized.StringCollection = My.Settings.DocumentControlColumnFormat
                             If myCollection.Count > 0 Then
                                 For Each myDGC In CType(sender, DataGridView).Columns
-                                    u = Microsoft.VisualBasic.Split(myCollection.Item(i), ",")
-                                    myDGC.Width = CType(u(0), Integer)
-                                    myDGC.Visible = CType(u(1), Boolean)
+                                    aWidthVisible = Microsoft.VisualBasic.Split(myCollection.Item(i), ",")
+                                    myDGC.Width = CType(aWidthVisible(0), Integer)
+                                    myDGC.Visible = CType(aWidthVisible(1), Boolean)
                                     i = i + 1
                                 Next
                             End If
@@ -2044,9 +2044,9 @@ Public Class frmWinCCAuditChild
                             If myCollection.Count > 0 Then
 
                                 For Each myDGC In CType(sender, DataGridView).Columns
-                                    u = Microsoft.VisualBasic.Split(myCollection.Item(i), ",")
-                                    myDGC.Width = CType(u(0), Integer)
-                                    myDGC.Visible = CType(u(1), Boolean)
+                                    aWidthVisible = Microsoft.VisualBasic.Split(myCollection.Item(i), ",")
+                                    myDGC.Width = CType(aWidthVisible(0), Integer)
+                                    myDGC.Visible = CType(aWidthVisible(1), Boolean)
                                     i = i + 1
                                 Next
                             End If
