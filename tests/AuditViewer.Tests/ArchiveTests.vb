@@ -1,8 +1,8 @@
 Imports System.Reflection
 
 ''' <summary>
-''' J4 archives, J6 date filter, J9 clear, J10 autosize, J11 column menu, J12 export, J13 print,
-''' J14 font, J17 window layout.
+''' Archive files, the date filter, clear, autosize, the column menu, export, print, change font
+''' and the window layout.
 ''' </summary>
 <Collection("UI")>
 Public Class ArchiveTests

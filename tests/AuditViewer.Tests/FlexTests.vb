@@ -2,8 +2,7 @@ Imports System.Globalization
 Imports System.Text
 
 ''' <summary>
-''' J5 flex audit files through the text driver and through ParseTextFile, J8 custom queries on
-''' them.
+''' Flex audit files through the text driver and through ParseTextFile, and custom queries on them.
 ''' </summary>
 <Collection("UI")>
 Public Class FlexTests

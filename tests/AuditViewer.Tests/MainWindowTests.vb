@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports System.Resources
 
 ''' <summary>
-''' J1 start, J2 the source dialog, J15 view, J16 language, J18 help and about, J19 exit.
+''' Start, the source dialog, view, language, help and about, exit.
 ''' </summary>
 <Collection("UI")>
 Public Class MainWindowTests

@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' J2 and J3 on a SQL Server audit database, J7 the filter tree, J8 custom queries.
+''' Selecting and querying a SQL Server audit database, the filter tree, custom queries.
 ''' </summary>
 <Collection("UI")>
 Public Class SqlTests
