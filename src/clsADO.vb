@@ -31,7 +31,7 @@ Public Class clsADO
 
         Try
 
-            'Moglicherweise wird fur die Abfrage eine hohere Timeout-Zeit fÃƒÂ¼r den SQL Befehl benotigt
+            'Möglicherweise wird für die Abfrage eine höhere Timeout-Zeit für den SQL Befehl benötigt
             dbCommand.CommandTimeout = 200
 
             dbDataAdapter.SelectCommand.Connection = dbConnection
