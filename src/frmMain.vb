@@ -163,7 +163,6 @@ Public Class frmMain
 
             ' Resource Key: mnuFilePrintPreview
             Me.mnuFilePrintPreview.Text = m_ResourceManager.GetString("mnuFilePrintPreview.Text")
-            Me.mnuFilePrintPreview.Text = m_ResourceManager.GetString("mnuFilePrintPreview.Text")
             Me.mnuFilePrintPreview.Tag = m_ResourceManager.GetString("mnuFilePrintPreview.Tag")
 
 
